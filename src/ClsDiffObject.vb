@@ -1,246 +1,299 @@
 Option Compare Text
+Imports System.Reflection
 
 ''' <summary>
-''' Two modes. The two-object constructor fills lstDiferencias through reflection. The list
-''' constructors build logDetalle text instead and leave lstDiferencias as Nothing, so the
-''' vDiferencias properties only apply to the first mode.
+''' Cargar diferencias de objetos de un mismo Tipo
 ''' </summary>
+''' <remarks></remarks>
 Public Class ClsDiffObject
-
-    Private Property _lstDiferencias As List(Of String)
+    ''' <summary>
+    ''' Objeto Original
+    ''' </summary>
+    ''' <remarks></remarks>
     Private Property ObjetoOriginal As Object
+    ''' <summary>
+    ''' Objeto a Comparar
+    ''' </summary>
+    ''' <remarks></remarks>
     Private Property ObjetoComparar As Object
+    ''' <summary>
+    ''' String con referencia as la propiedad proveniente de {str nombre_de_la_propiedad} y el valor dentro del objeto {str valor_actual}
+    ''' </summary>
+    ''' <remarks></remarks>
     Private Property _logDetalle As String
-    Private Property lstPropiedades As List(Of String)
-    Private Property lstTitulosProp As List(Of String)
-    Private Property lstTitulos As List(Of String)
-    Private Property soloDiferencia As Boolean
-    Private Property tieneEncabezado As Boolean
-    Private Property separador As String
-    Property dTable As DataTable
-
-    ReadOnly Property vDiferenciasEnLinea() As String
+    Public ReadOnly Property vDiferenciasEnLinea As String                      'Diferencias en linea para informaciones visuales, debug, etc.
         Get
             Dim ret As String = ""
-            For Each Dif As String In lstDiferencias
-                ret &= Dif & " "
+            For Each diff As String In lstDiferencias
+                ' Every entry is followed by a space, so a non-empty result ends with one. An
+                ' empty list gives "".
+                ret &= diff & " "
             Next
             Return ret
         End Get
-
     End Property
 
-    ReadOnly Property vDiferenciasBaseLinea() As String
+    Public ReadOnly Property vDiferenciasBaseLinea As String                    'Diferencias en linea para sentencias que se ejecutaran en base, esto elimina el id
         Get
             Dim ret As String = ""
-            For Each Dif As String In lstDiferencias
-                ' Entries are skipped only when a segment split on "_" is exactly "id". "a_id_b 1
-                ' -> 2" is dropped, but "a_id 1 -> 2" is kept, because its last segment also
-                ' carries the values.
-                If Not Dif.Split("_"c).Contains("id") Then
-                    ret &= Dif & " "
+            For Each diff As String In lstDiferencias
+                ' An entry is left out only when one of its underscore-separated pieces equals
+                ' "id" exactly. Enumerable.Contains compares case-sensitively, so Option Compare
+                ' Text does not apply.
+                If Not diff.Split("_").Contains("id") Then
+                    ret &= diff & " "
                 End If
-
             Next
-
             Return ret
         End Get
     End Property
 
     Public ReadOnly Property lstDiferencias As List(Of String)
         Get
+            ' Only the two-object constructor fills this list. With the other constructors it
+            ' stays Nothing.
             Return _lstDiferencias
         End Get
     End Property
 
-    Public ReadOnly Property logDetalle() As String
+    Public ReadOnly Property logDetalle As String
         Get
+            ' Stays Nothing when no line was written. That happens when there is no property list,
+            ' when no titles are given, or when soloDiferencia finds no changes.
             Return _logDetalle
         End Get
-
     End Property
 
-    Sub New(objOriginal As Object, objComparar As Object)
-        ObjetoOriginal = objOriginal
-        ObjetoComparar = objComparar
+    Private Property lstPropiedades As List(Of String)
+    Private Property lstTitulosProp As List(Of String)
+    Private Property lstTitulos As List(Of String)
+    Private Property soloDiferencia As Boolean
+    Private Property tieneEncabezado As Boolean
+    Private Property separador As String
+    Public Property dTable As DataTable
+#Region "Constructor que obtiene diferencias de 2 variables de tipo Objects"
+    Public Sub New(objOriginal As Object, objComparar As Object)
+        Me.ObjetoOriginal = objOriginal
+
+        Me.ObjetoComparar = objComparar
+        ' Differences are computed once, here in the constructor. Later changes to either object
+        ' are not reflected.
         ProcDif()
     End Sub
-
-    Sub New(lstPropiedades As List(Of String), lstTitulos As List(Of String), objComparar As Object, Optional objOriginal As Object = Nothing, Optional soloDiferencias As Boolean = True, Optional separador As String = "| ", Optional tieneEncabezado As Boolean = False)
+    Private Property _lstDiferencias As List(Of String)
+#End Region
+#Region "Constructor que crear log de diferencias de objetos basandose en una lista de titulos determinado si solo se cargaron las propiedades a presentar"
+    ''' <summary>
+    ''' Constructor que crear log de diferencias de objetos basandose en una lista de titulos determinado si solo se cargaron las propiedades a presentar
+    ''' </summary>
+    ''' <param name="lstPropiedades">Listado de Nombre de propiedades, deben existir en el objeto, el orden debe coindidir con el de Titulos</param>
+    ''' <param name="lstTitulos">Listado de titulos, deben corresponder con las propiedades agregadas en lstPropiedades</param>
+    ''' <param name="objComparar">Objeto a anilsar</param>
+    ''' <param name="objOriginal">Objeto Original en caso de modificacion, en caso de ser un objeto nuevo no ingresar este parametro</param>
+    ''' <param name="soloDiferencias">Antes de adicionar al string de LOG verifica si hay diferencias</param>
+    ''' <param name="separador">Agrego esto para que agarre "|" como separador, pero si se usa otro para otro producto esta configurable</param>
+    ''' <param name="tieneEncabezado">Si tiene encabezado no toma el valor de propiedad anterior, porque por la construccion del DataTable sobreescribe el primer registro</param> 
+    ''' <remarks></remarks>
+    Public Sub New(lstPropiedades As List(Of String), lstTitulos As List(Of String), objComparar As Object,
+                   Optional objOriginal As Object = Nothing, Optional soloDiferencias As Boolean = True,
+                   Optional separador As String = "| ", Optional tieneEncabezado As Boolean = False)
         Me.lstPropiedades = lstPropiedades
         Me.lstTitulos = lstTitulos
-        ObjetoOriginal = objOriginal
-        ObjetoComparar = objComparar
-        soloDiferencia = soloDiferencias
-        lstTitulosProp = Nothing
+        Me.ObjetoOriginal = objOriginal
+        Me.ObjetoComparar = objComparar
+        Me.soloDiferencia = soloDiferencias
+        Me.lstTitulosProp = Nothing 'Para desplegar diferencias de objetos basados en titulos, Ej: Propiedad productos de cliente que despliego como encabezado "Codigo - Descripcion - Cantidad, etc." en lugar de las propiedades del producto
         Me.tieneEncabezado = tieneEncabezado
         Me.separador = separador
+        ' The audit line is built once, in the constructor.
         stringLog()
     End Sub
-
-    Sub New(lstPropiedades As List(Of String), objComparar As Object, lstTitulosProp As List(Of String), Optional objOriginal As Object = Nothing, Optional soloDiferencias As Boolean = True, Optional tieneEncabezado As Boolean = False, Optional separador As String = "| ")
+#End Region
+#Region "Constructor que crear log de diferencias de objetos basandose en una lista de titulos de propiedades determinado si solo se cargaron las propiedades a presentar"
+    ''' <summary>
+    ''' Constructor que crear log de diferencias de objetos basandose en una lista de titulos de propiedades determinado si solo se cargaron las propiedades a presentar
+    ''' </summary>
+    ''' <param name="lstPropiedades">Listado de Nombre de propiedades, deben existir en el objeto, el orden debe coindidir con el de Titulos</param>
+    ''' <param name="objComparar">Objeto a Anilzar, si usaremos Titulos de Propiedades el objeto debe ser el Objeto Original</param>
+    ''' <param name="lstTitulosProp">Listado de Proiedades para que el log dedesglose el contenido del valor</param>
+    ''' <param name="objOriginal">Si ya no hay</param>
+    ''' <param name="soloDiferencias"></param>
+    ''' <param name="tieneEncabezado">Si tiene encabezado no toma el valor de propiedad anterior, porque por la construccion del DataTable sobreescribe el primer registro</param> 
+    ''' <remarks></remarks>
+    Public Sub New(lstPropiedades As List(Of String), objComparar As Object, lstTitulosProp As List(Of String),
+                   Optional objOriginal As Object = Nothing, Optional soloDiferencias As Boolean = True, Optional tieneEncabezado As Boolean = False,
+                   Optional separador As String = "| ")
         Me.lstPropiedades = lstPropiedades
         Me.lstTitulos = Nothing
-        ObjetoOriginal = objOriginal
-        ObjetoComparar = objComparar
-        soloDiferencia = soloDiferencias
+        Me.ObjetoOriginal = objOriginal
+        Me.ObjetoComparar = objComparar
+        Me.soloDiferencia = soloDiferencias
         Me.lstTitulosProp = lstTitulosProp
         Me.tieneEncabezado = tieneEncabezado
         Me.separador = separador
+
         stringLog()
     End Sub
-
+#End Region
+#Region "Procesar Diferencias"
+    ''' <summary>
+    ''' Verificar solo propiedades de objeto String
+    ''' </summary>
+    ''' <remarks></remarks>
     Private Sub ProcDif()
         _lstDiferencias = New List(Of String)
-        ' Both objects must be non-null. Objects of different runtime types produce an empty list
-        ' rather than an error.
-        If ObjetoOriginal.GetType = ObjetoComparar.GetType Then
-            ' Only String, Date, Integer, UInt32 and Decimal properties without index parameters
-            ' are compared. Boolean, Long, nullable and object properties are never reported.
-            For Each pt As System.Reflection.PropertyInfo In ObjetoOriginal.GetType.GetProperties.Where(Function(p) (p.PropertyType Is GetType(String) Or p.PropertyType Is GetType(Date) Or p.PropertyType Is GetType(Integer) Or p.PropertyType Is GetType(UInt32) Or p.PropertyType Is GetType(Decimal)) And p.GetIndexParameters().Count = 0).ToList
-                Dim valorOriginal As Object = pt.GetValue(ObjetoOriginal, Nothing), valorNuevo As Object = pt.GetValue(ObjetoComparar, Nothing)
-                ' Option Compare Text makes the name test and the late-bound value test
-                ' case-insensitive. "ID" is excluded too, and "abc" versus "ABC" counts as
-                ' unchanged.
-                If pt.Name <> "id" And valorOriginal <> valorNuevo Then
-                    ' For example, "Precio 10 -> 12".
-                    _lstDiferencias.Add(pt.Name & " " & valorOriginal & " -> " & valorNuevo)
+        ' Both objects must be non-null. Objects of different runtime types produce an empty list,
+        ' not an error.
+        If ObjetoOriginal.GetType() = ObjetoComparar.GetType Then
+            ' Only non-indexed properties of type String, Date, Int32, UInt32 or Decimal are
+            ' compared. Properties of any other type, such as Boolean, Long or nullable types, are
+            ' never listed even when they change.
+            For Each prop As PropertyInfo In ObjetoOriginal.GetType().GetProperties().Where(Function(pt) (pt.PropertyType = GetType(String) Or pt.PropertyType = GetType(Date) Or pt.PropertyType = GetType(Int32) Or pt.PropertyType = GetType(UInt32) Or pt.PropertyType = GetType(Decimal)) And pt.GetIndexParameters.Count() = 0).ToList
+                Dim oVal As Object = prop.GetValue(ObjetoOriginal, Nothing)     'Valor original
+                Dim cVal As Object = prop.GetValue(ObjetoComparar, Nothing)    'Valor de Objeto a comparar
+                ' Option Compare Text makes both tests case-insensitive. A property named "ID" or
+                ' "Id" is skipped too, and a string that changed only in letter case is not
+                ' recorded.
+                If prop.Name <> "id" And oVal <> cVal Then    'Safo ID de modificación
+                    ' Each entry is the property name, then the old and new values, e.g. "Nombre
+                    ' Ana -> Eva".
+                    _lstDiferencias.Add(prop.Name & " " & oVal & " -> " & cVal)
                 End If
             Next
         End If
     End Sub
 
+    ''' <summary>
+    ''' Cargar Diferencias basando el resultado en el orden de lstPropiedades
+    ''' </summary>
+    ''' <remarks></remarks>
     Private Sub stringLog()
         Dim lstLog As New List(Of String)
         Dim lstLogModificacion As New List(Of String)
-        ' Without a property list, logDetalle stays Nothing.
-        If lstPropiedades Is Nothing Then Return
-        ' With no original object, the record is treated as new and every listed value is logged
-        ' instead of a comparison.
-        If ObjetoOriginal Is Nothing Then logObjetoNuevo(lstLog) : Exit Sub
-        LogObjetoModificacion(lstLog, lstLogModificacion)
+        ' Without a property list nothing is logged. Without an original the record is treated as
+        ' new, and only current values are listed.
+        If lstPropiedades Is Nothing Then
+            Exit Sub
+        ElseIf ObjetoOriginal Is Nothing Then    'DNEW
+            logObjetoNuevo(lstLog)
+            Exit Sub
+        End If
 
+        LogObjetoModificacion(lstLog, lstLogModificacion)
     End Sub
 
     ''' <summary>
-    ''' Titles pair with values by position, so every listed property must exist on the object and
-    ''' the title list must not be longer than the values.
+    ''' Objeto Nuevo
     ''' </summary>
+    ''' <remarks></remarks>
     Private Sub logObjetoNuevo(ByRef lstLog As List(Of String))
-        For Each propiedad As String In lstPropiedades
-            If ObjetoComparar.GetType.GetProperty(propiedad) IsNot Nothing Then
-                Dim valor As String = ObjetoComparar.GetType.GetProperty(propiedad).GetValue(ObjetoComparar, Nothing)
-                lstLog.Add(valor)
+        For Each prop As String In lstPropiedades
+            ' Names not found on the type are skipped. That shortens lstLog and shifts its indexes
+            ' against the titles, so every name must exist and keep the same order as the titles.
+            If ObjetoComparar.GetType.GetProperty(prop) IsNot Nothing Then
+                ' The value is converted to String as it is added, because the list holds strings.
+                lstLog.Add(ObjetoComparar.GetType.GetProperty(prop).GetValue(ObjetoComparar, Nothing))
             End If
         Next
-        ' Here each label is read from the object's own property named in lstTitulosProp, with
-        ' spaces turned into underscores. A label value "Fecha Alta" gives "Fecha_Alta".
-        If lstTitulosProp Is Nothing Then
-            If lstTitulos Is Nothing Then Exit Sub
 
-            For i = 0 To lstTitulos.Count - 1
-                ' With the default separator this gives "Nombre: Ana | ". A blank value prints
-                ' "Sin Especificar".
-                _logDetalle &= String.Format("{0}: {1} {2}",
-                   lstTitulos(i).TrimEnd,
-                   IIf(lstLog(i).TrimEnd = "", "Sin Especificar", lstLog(i).TrimEnd),
-                   separador)
+        If lstTitulosProp Is Nothing Then
+            If lstTitulos Is Nothing Then
+                Exit Sub
+            End If
+            For i As Integer = 0 To lstTitulos.Count - 1
+                ' With the default separator this yields e.g. "Nombre: Ana | ". A blank or
+                ' whitespace-only value is shown as "Sin Especificar".
+                _logDetalle &= String.Format("{0}: {1} {2}", lstTitulos(i).TrimEnd, IIf(lstLog(i).TrimEnd = "", "Sin Especificar", lstLog(i).TrimEnd), separador)
             Next
         Else
-            For i = 0 To lstTitulosProp.Count - 1
-                _logDetalle &= String.Format("{0}: {1} {2}",
-                    Replace(ObjetoComparar.GetType.GetProperty(lstTitulosProp(i).TrimEnd).GetValue(ObjetoComparar, Nothing), " ", "_"),
-                    IIf(lstLog(i).TrimEnd = "", "Sin Especificar", lstLog(i).TrimEnd),
-                    separador)
+            For i As Integer = 0 To lstTitulosProp.Count - 1
+                ' The caption is the value of the property named in lstTitulosProp, read from
+                ' ObjetoComparar, with spaces turned into underscores. A value of "Cable rojo"
+                ' gives "Cable_rojo: 5 | ".
+                _logDetalle &= String.Format("{0}: {1} {2}", Replace(ObjetoComparar.GetType.GetProperty(lstTitulosProp(i).TrimEnd).GetValue(ObjetoComparar, Nothing), " ", "_"),
+                             IIf(lstLog(i).TrimEnd = "", "Sin Especificar", lstLog(i).TrimEnd), separador)
             Next
         End If
-
     End Sub
 
+    ''' <summary>
+    ''' Obtener string con los valores de las difrentes propiedades en el orden espcificado
+    ''' </summary>
+    ''' <param name="lstLog"></param>
+    ''' <param name="lstLogModificacion"></param>
+    ''' <remarks></remarks>
     Private Sub LogObjetoModificacion(ByRef lstLog As List(Of String), ByRef lstLogModificacion As List(Of String))
-        For Each propiedad As String In lstPropiedades
-            If ObjetoComparar.GetType.GetProperty(propiedad) IsNot Nothing Then
-                Dim valor As String = ObjetoComparar.GetType.GetProperty(propiedad).GetValue(ObjetoComparar, Nothing)
-                lstLog.Add(valor)
-            End If
-
-        Next
-
-        ' Old values are read in the same property order, so index i compares the same field in
-        ' both lists.
-        For Each propiedad As String In lstPropiedades
-            If ObjetoOriginal.GetType.GetProperty(propiedad) IsNot Nothing Then
-                Dim valor As String = ObjetoOriginal.GetType.GetProperty(propiedad).GetValue(ObjetoOriginal, Nothing)
-
-                lstLogModificacion.Add(valor)
+        'Valores Actuales:
+        For Each prop As String In lstPropiedades
+            If ObjetoComparar.GetType.GetProperty(prop) IsNot Nothing Then
+                lstLog.Add(ObjetoComparar.GetType.GetProperty(prop).GetValue(ObjetoComparar, Nothing))
             End If
         Next
+
+        'Valores Anteriores
+        For Each prop As String In lstPropiedades
+            ' Previous values are read from ObjetoOriginal with the same names. Both lists must
+            ' line up index by index with the titles.
+            If ObjetoOriginal.GetType.GetProperty(prop) IsNot Nothing Then
+                lstLogModificacion.Add(ObjetoOriginal.GetType.GetProperty(prop).GetValue(ObjetoOriginal, Nothing))
+            End If
+        Next
+
         If lstTitulosProp Is Nothing Then
-            If lstTitulos Is Nothing Then Exit Sub
-            For i = 0 To lstTitulos.Count - 1
-                ' A field whose new value is Nothing is left out of the log entirely.
-                If lstLog(i) Is Nothing Then
-                Else
+            If lstTitulos Is Nothing Then
+                Exit Sub
+            End If
+            For i As Integer = 0 To lstTitulos.Count - 1
+                ' Positions whose current value is Nothing add no text.
+                If lstLog(i) IsNot Nothing Then
                     If soloDiferencia Then
-                        ' The comparison follows Option Compare Text, so changes in letter case
-                        ' alone are not logged. Output looks like "Estado: A -> B | ".
-                        If lstLog(i) <> lstLogModificacion(i) Then _logDetalle &= String.Format("{0}: {1} -> {2} {3}",
-                        lstTitulos(i).TrimEnd,
-                        lstLogModificacion(i).TrimEnd,
-                       lstLog(i).TrimEnd,
-                       separador)
+                        ' Only changed values are logged, e.g. "Nombre: Ana -> Eva | ". Under
+                        ' Option Compare Text a case-only change counts as equal.
+                        If lstLog(i) <> lstLogModificacion(i) Then
+                            _logDetalle &= String.Format("{0}: {1} -> {2} {3}", lstTitulos(i).TrimEnd, lstLogModificacion(i).TrimEnd, lstLog(i).TrimEnd, separador)
+                        End If
                     Else
-                        ' When every field is logged, the arrow is dropped if the old value is
-                        ' blank, and a blank new value prints "Sin Especificar".
-                        _logDetalle &= String.Format("{0}: {1}{2} {3} {4}",
-                        lstTitulos(i).TrimEnd,
-                        lstLogModificacion(i).TrimEnd,
-                        IIf(String.IsNullOrWhiteSpace(lstLogModificacion(i).TrimEnd), "", " ->"),
-                       IIf(String.IsNullOrWhiteSpace(lstLog(i).TrimEnd), "Sin Especificar", lstLog(i).TrimEnd),
-                       separador)
+                        ' When the old value is blank the arrow is dropped. A blank old value and
+                        ' a current "Ana" give "Nombre:  Ana | ".
+                        _logDetalle &= String.Format("{0}: {1}{2} {3} {4}", lstTitulos(i).TrimEnd, lstLogModificacion(i).TrimEnd,
+                                                     IIf(String.IsNullOrWhiteSpace(lstLogModificacion(i).TrimEnd), "", " ->"),
+                                                     IIf(String.IsNullOrWhiteSpace(lstLog(i).TrimEnd), "Sin Especificar", lstLog(i).TrimEnd), separador)
                     End If
-
                 End If
             Next
         Else
             If lstTitulosProp Is Nothing Then Exit Sub
-            For i = 0 To lstTitulosProp.Count - 1
-                If lstLog(i) Is Nothing Then
-                Else
+            For i As Integer = 0 To lstTitulosProp.Count - 1
+                If lstLog(i) IsNot Nothing Then
                     If soloDiferencia Then
-                        If lstLog(i) <> lstLogModificacion(i) Then _logDetalle &= String.Format("{0}: {1} -> {2} {3}",
-                            Replace(ObjetoComparar.GetType.GetProperty(lstTitulosProp(i).TrimEnd).GetValue(ObjetoComparar, Nothing), " ", "_"),
-                            lstLogModificacion(i).TrimEnd,
-                            lstLog(i).TrimEnd,
-                            separador)
+                        If lstLog(i) <> lstLogModificacion(i) Then
+                            _logDetalle &= String.Format("{0}: {1} -> {2} {3}",
+                                                         Replace(ObjetoComparar.GetType.GetProperty(lstTitulosProp(i).TrimEnd).GetValue(ObjetoComparar, Nothing), " ", "_"),
+                                                         lstLogModificacion(i).TrimEnd, lstLog(i).TrimEnd, separador)
+                        End If
                     Else
-                        ' With a header, the first entry shows only its old value and no arrow.
-                        If tieneEncabezado Then
+                        ' With a header, the first position prints only its previous value with no
+                        ' arrow. Every later position prints old -> new.
+                        If tieneEncabezado Then 'Al tener encabezado de Titulos, el DataTable reescribe todo el primer resultados, por lo que lstLogModificacion siempre es "" en el primer registro.
                             If i > 0 Then
                                 _logDetalle &= String.Format("{0}: {1} -> {2} {3}",
-                                Replace(ObjetoComparar.GetType.GetProperty(lstTitulosProp(i).TrimEnd).GetValue(ObjetoComparar, Nothing), " ", "_"),
-                                lstLogModificacion(i).TrimEnd,
-                                lstLog(i).TrimEnd,
-                                separador)
+                                                            Replace(ObjetoComparar.GetType.GetProperty(lstTitulosProp(i).TrimEnd).GetValue(ObjetoComparar, Nothing), " ", "_"),
+                                                            lstLogModificacion(i).TrimEnd, lstLog(i).TrimEnd, separador)
                             Else
                                 _logDetalle &= String.Format("{0}: {1} {2}",
-                                Replace(ObjetoComparar.GetType.GetProperty(lstTitulosProp(i).TrimEnd).GetValue(ObjetoComparar, Nothing), " ", "_"),
-                                lstLogModificacion(i).TrimEnd,
-                                separador)
+                                                            Replace(ObjetoComparar.GetType.GetProperty(lstTitulosProp(i).TrimEnd).GetValue(ObjetoComparar, Nothing), " ", "_"),
+                                                           lstLogModificacion(i).TrimEnd, separador)
                             End If
                         Else
-
                             _logDetalle &= String.Format("{0}: {1} -> {2} {3}",
-                            Replace(ObjetoComparar.GetType.GetProperty(lstTitulosProp(i).TrimEnd).GetValue(ObjetoComparar, Nothing), " ", "_"),
-                            lstLogModificacion(i).TrimEnd,
-                            lstLog(i).TrimEnd,
-                            separador)
+                                                        Replace(ObjetoComparar.GetType.GetProperty(lstTitulosProp(i).TrimEnd).GetValue(ObjetoComparar, Nothing), " ", "_"),
+                                                        lstLogModificacion(i).TrimEnd, lstLog(i).TrimEnd, separador)
                         End If
-                    End If
 
+                    End If
                 End If
             Next
         End If
     End Sub
-
+#End Region
 End Class

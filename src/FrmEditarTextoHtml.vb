@@ -1,105 +1,109 @@
-Imports System.Windows.Forms
-Imports Telerik.WinControls.RichTextEditor.UI
+Imports Telerik.WinControls
 Imports Telerik.WinControls.UI
-
+Imports Telerik.WinControls.RichTextEditor
+Imports Telerik.WinControls.RichTextEditor.UI
+Imports Telerik.WinForms.RichTextEditor.RichTextBoxUI.Menus
+Imports Telerik.WinForms.Documents.Model
+Imports Telerik.WinForms.Documents.FormatProviders.Html
+Imports Telerik.WinForms.Documents.FormatProviders
+Imports Telerik.WinForms.Documents.FormatProviders.Txt
 Public Class FrmEditarTextoHtml
-	Private radRichTextEditor As Telerik.WinControls.UI.RadRichTextEditor
-	Private providerHtml As New Telerik.WinForms.Documents.FormatProviders.Html.HtmlFormatProvider
-	Private providerPlainText As New Telerik.WinForms.Documents.FormatProviders.Txt.TxtFormatProvider
+    Dim radRichTextEditor As RadRichTextEditor
+    Dim providerHtml As New HtmlFormatProvider
+    Dim providerPlainText As New TxtFormatProvider
 
-	Public strTextoHtml As String
-	Public strTextoPlano As String
+    Public strTextoHtml As String
+    Public strTextoPlano As String
 
-	Public Sub New()
-		InitializeComponent()
-	End Sub
-
-	Public Sub New(strTextoPlano As String, Optional strTextoHtml As String = "")
-		InitializeComponent()
-
-		Me.strTextoPlano = strTextoPlano
-		Me.strTextoHtml = strTextoHtml
-	End Sub
-
-	Private Sub FrmEditarTextoHtml_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-		InicializarComponenteTextEditor()
-		pbxInfoFormatoTexto.Image = My.Resources.info.ToBitmap
-
-		Dim s As String = ""
-		' HTML wins over plain text when both are non-blank.
-		If Not String.IsNullOrWhiteSpace(strTextoHtml) Then
-			s = strTextoHtml
-		ElseIf Not String.IsNullOrWhiteSpace(strTextoPlano) Then
-			s = strTextoPlano
-		End If
-
-		' Both sources go through the HTML importer, including plain text. With nothing to load,
-		' the editor keeps its empty default document.
-		If Not String.IsNullOrWhiteSpace(s) Then
-			Dim provider As New Telerik.WinForms.Documents.FormatProviders.Html.HtmlFormatProvider()
-			radRichTextEditor.Document = provider.Import(s)
-		End If
-	End Sub
-
-	Private Sub InicializarComponenteTextEditor()
-		radRichTextEditor = New RadRichTextEditor()
-		radRichTextEditor.Dock = DockStyle.Fill
-		radRichTextEditor.DocumentInheritsDefaultStyleSettings = True
-		Me.spcPrincipal.Panel1.Controls.Add(radRichTextEditor)
-		radRichTextEditor.Size = txtEditorTexto.Size
-		' The rich editor takes the text box's place in the same panel.
-		txtEditorTexto.Visible = False
-		radRichTextEditor.ChangeParagraphSpacingAfter(0)
-		radRichTextEditor.RichTextBoxElement.ChangeFontSize(Telerik.WinForms.Documents.Model.Unit.PointToDip(10))
-
-        Dim cm As Telerik.WinControls.RichTextEditor.UI.ContextMenu = CType(CObj(radRichTextEditor.RichTextBoxElement.ContextMenu), Telerik.WinControls.RichTextEditor.UI.ContextMenu)
-        AddHandler cm.Showing, AddressOf Me.ContextMenu_Showing
+    Public Sub New()
+        ' This call is required by the designer.
+        InitializeComponent()
+    End Sub
+    Public Sub New(strTextoPlano As String, Optional strTextoHtml As String = "")
+        ' This call is required by the designer.
+        InitializeComponent()
+        ' Add any initialization after the InitializeComponent() call.
+        Me.strTextoPlano = strTextoPlano
+        Me.strTextoHtml = strTextoHtml
     End Sub
 
-    Private Sub OnInsertarTabla(ByVal sender As Object, ByVal e As EventArgs)
-		Me.radRichTextEditor.ShowInsertTableDialog()
-	End Sub
+    Private Sub FrmEditarTextoHtml_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        InicializarComponenteTextEditor()
+        pbxInfoFormatoTexto.Image = My.Resources.Resources.info.ToBitmap
+        Dim strTextoIniciar As String = ""
+        ' HTML wins over plain text when both are given. A whitespace-only value counts as empty,
+        ' and if both are empty the editor opens blank.
+        If Not String.IsNullOrWhiteSpace(strTextoHtml) Then
+            strTextoIniciar = strTextoHtml
+        ElseIf Not String.IsNullOrWhiteSpace(strTextoPlano) Then
+            strTextoIniciar = strTextoPlano
+        End If
+        If Not String.IsNullOrWhiteSpace(strTextoIniciar) Then
+            Dim providerHtml As New HtmlFormatProvider
+            radRichTextEditor.Document = providerHtml.Import(strTextoIniciar)
+        End If
+    End Sub
 
-	Private Sub ContextMenu_Showing(ByVal sender As System.Object, ByVal e As Telerik.WinForms.RichTextEditor.RichTextBoxUI.Menus.ContextMenuEventArgs)
-		' Showing fires on every open, so a new item and group are built each time and the option
-		' appears once per menu.
-		Dim insertTable As RadMenuItem = New RadMenuItem()
-		insertTable.Text = "Insertar Tabla"
-		AddHandler insertTable.Click, AddressOf Me.OnInsertarTabla
+    Private Sub InicializarComponenteTextEditor()
 
-		Dim group As New Telerik.WinForms.RichTextEditor.RichTextBoxUI.Menus.ContextMenuGroup()
-		group.Add(insertTable)
+        radRichTextEditor = New RadRichTextEditor
+        radRichTextEditor.Dock = DockStyle.Fill
+        radRichTextEditor.DocumentInheritsDefaultStyleSettings = True
+        spcPrincipal.Panel1.Controls.Add(radRichTextEditor)
+        radRichTextEditor.Size = txtEditorTexto.Size
+        ' The designer TextBox only reserves the layout; the rich editor takes its size and is
+        ' shown in its place.
+        txtEditorTexto.Visible = False
 
-		e.ContextMenuGroupCollection.Add(group)
-	End Sub
+        radRichTextEditor.ChangeParagraphSpacingAfter(0)
+        ' Telerik sizes fonts in DIPs, so 10 points becomes 10 × 96 / 72 ≈ 13.33.
+        radRichTextEditor.RichTextBoxElement.ChangeFontSize(Unit.PointToDip(10))
 
-	Private Sub btnAceptar_Click(sender As Object, e As EventArgs) Handles btnAceptar.Click
-		' Obtener el contenido del RadDocument y convertirlo a HTML y en texto plano.
-		Dim radDoc As Telerik.WinForms.Documents.Model.RadDocument = radRichTextEditor.Document
-		' On export failure the dialog stays open with no result set.
-		Try
-			Dim stHtml As String = providerHtml.Export(radDoc)
-			Dim pPlainText As String = providerPlainText.Export(radDoc)
+        Dim cntMenuContextual As Telerik.WinControls.RichTextEditor.UI.ContextMenu = CType(radRichTextEditor.RichTextBoxElement.ContextMenu, Telerik.WinControls.RichTextEditor.UI.ContextMenu)
+        AddHandler cntMenuContextual.Showing, AddressOf ContextMenu_Showing
 
-			' Fields and Tag change only when the exported text is not blank; otherwise they keep
-			' the constructor values, yet the dialog still returns OK.
-			If Not String.IsNullOrWhiteSpace(pPlainText) Then
-				strTextoHtml = stHtml
-				strTextoPlano = pPlainText
-				Me.Tag = strTextoHtml
-			End If
+    End Sub
 
-			Me.DialogResult = DialogResult.OK
-			Me.Close()
+    Private Sub OnInsertarTabla(sender As Object, e As EventArgs)
 
-		Catch ex As Exception
-			MessageBox.Show("Ocurrio un error al intentar generar el texto en formato html.", "Atención", MessageBoxButtons.OK, MessageBoxIcon.Information)
-		End Try
+        radRichTextEditor.ShowInsertTableDialog()
+    End Sub
+    ''' <summary>
+    ''' This runs on every menu opening, so a new table item and group are built each time.
+    ''' </summary>
+    Private Sub ContextMenu_Showing(sender As Object, e As Telerik.WinForms.RichTextEditor.RichTextBoxUI.Menus.ContextMenuEventArgs)
 
-	End Sub
+        Dim menuItemInsertarTabla As New RadMenuItem() With {.Text = "Insertar Tabla"}
+        AddHandler menuItemInsertarTabla.Click, AddressOf OnInsertarTabla
 
-	Private Sub btnCancelar_Click(sender As Object, e As EventArgs) Handles btnCancelar.Click
-		Me.DialogResult = DialogResult.Cancel
-		Me.Close()
-	End Sub
+        Dim grpMenu As New Telerik.WinForms.RichTextEditor.RichTextBoxUI.Menus.ContextMenuGroup
+        grpMenu.Add(menuItemInsertarTabla)
+        e.ContextMenuGroupCollection.Add(grpMenu)
+    End Sub
+    Private Sub btnAceptar_Click(sender As Object, e As EventArgs) Handles btnAceptar.Click
+        Dim curDocument As RadDocument = radRichTextEditor.Document
+        Try
+            Dim TextoHtml As String = providerHtml.Export(curDocument)
+            Dim TextoPlano As String = providerPlainText.Export(curDocument)
+            ' If the exported plain text is blank, the previous strTextoHtml, strTextoPlano and
+            ' Tag are kept, yet the dialog still closes with OK.
+            If Not String.IsNullOrWhiteSpace(TextoPlano) Then
+                Me.strTextoHtml = TextoHtml
+                Me.strTextoPlano = TextoPlano
+                ' Tag carries the same HTML for callers that read it instead of the field.
+                Me.Tag = Me.strTextoHtml
+            End If
+            Me.DialogResult = DialogResult.OK
+            Me.Close()
+        Catch ex As Exception
+            MessageBox.Show("Ocurrio un error al intentar generar el texto en formato html.", "Atención",
+                                                       MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End Try
+    End Sub
+
+    Private Sub btnCancelar_Click(sender As Object, e As EventArgs) Handles btnCancelar.Click
+        Me.DialogResult = DialogResult.Cancel
+        Me.Close()
+    End Sub
+
 End Class

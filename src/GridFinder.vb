@@ -1,48 +1,75 @@
 Option Compare Text
 
-
 Public Class GridFinder
-    Private _Grilla As DataGridView
-    Private siempreVisible As Boolean = False
-    Private listaABuscar As New List(Of Integer)
-    Private indexCol As Integer = 0
-    Private buscarExacto As Boolean = False
-    Private tiempoVisible As Integer = 0
-    Public Event TeclaPresionada(sender As Object, e As KeyEventArgs)
-    Private lstTeclasBusqueda As List(Of Keys) = {Keys.Enter, Keys.F3}.ToList
 
-    Public Sub New()
+    Public Event TeclaPresionada(sender As Object, e As KeyEventArgs)
+
+    Sub New()
 
         ' Llamada necesaria para el diseñador.
         InitializeComponent()
 
-        btnSalir.Image = My.Resources.cross
+        ' Agregue cualquier inicialización después de la llamada a InitializeComponent().
+        Me.btnSalir.Image = My.Resources.cross
 
     End Sub
+
+#Region "Variables"
+
+    Dim siempreVisible As Boolean = False
+    Dim listaABuscar As List(Of Integer) = New List(Of Integer)()
+    Dim indexCol As Integer = 0
+    Dim buscarExacto As Boolean = False
+    Dim tiempoVisible As Integer = 0
+    Dim lstTeclasBusqueda As List(Of System.Windows.Forms.Keys) = New List(Of System.Windows.Forms.Keys)({System.Windows.Forms.Keys.[Return], System.Windows.Forms.Keys.F3})
+#End Region
+
+#Region "Eventos"
 
     Private Sub GridFinder_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         btnSalir.Visible = Not siempreVisible
-        Me.Visible = siempreVisible
-
-        ' The visible columns are used only when no list was given through buscarEnLista.
-        If Me.listaABuscar.Count = 0 Then
+        Visible = siempreVisible
+        ' Only when no columns were given through buscarEnLista do all visible columns become
+        ' searchable.
+        If listaABuscar.Count = 0 Then
             If _Grilla IsNot Nothing Then
-                Me.listaABuscar = (From col As DataGridViewColumn In _Grilla.Columns Where col.Visible Select col.Index).ToList
-                If listaABuscar.Any Then indexCol = listaABuscar.First
+                listaABuscar = _Grilla.Columns.Cast(Of DataGridViewColumn)().Where(Function(col) col.Visible).[Select](Function(col) col.Index).ToList()
+                If listaABuscar.Any() Then indexCol = listaABuscar.First()
             End If
         End If
 
-        ' Zero or less keeps the designer interval of 5000 ms.
-        If tiempoVisible > 0 Then tmrBuscar.Interval = tiempoVisible
+        If tiempoVisible > 0 Then
+            ' Milliseconds; zero or less keeps the 5000 set in the designer.
+            tmrBuscar.Interval = tiempoVisible
+        End If
+
     End Sub
+
+    Private Sub tmrBuscar_Tick(sender As Object, e As EventArgs) Handles tmrBuscar.Tick
+        If Me.Visible AndAlso Not siempreVisible Then btnSalir_Click(Nothing, Nothing)
+    End Sub
+
+    Private Sub btnSalir_Click(sender As Object, e As EventArgs) Handles btnSalir.Click
+        Me.Visible = False
+        tmrBuscar.Stop()
+    End Sub
+
+    Private Sub GridFinder_VisibleChanged(sender As Object, e As EventArgs) Handles MyBase.VisibleChanged
+        txtTexto.Focus()
+        txtTexto.SelectAll()
+        btnSalir.Visible = Not siempreVisible
+    End Sub
+#End Region
+
+#Region "Metodos Públicos"
 
     Public Sub mostrarSiempre(visible As Boolean)
         siempreVisible = visible
     End Sub
 
-    Public Sub buscarEnLista(ByVal listaABuscar As List(Of Integer))
+    Public Sub buscarEnLista(listaABuscar As List(Of Integer))
         Me.listaABuscar = listaABuscar
-        If listaABuscar.Any Then indexCol = listaABuscar.First
+        If Me.listaABuscar.Any() Then indexCol = listaABuscar.First()
     End Sub
 
     Public Sub busquedaExacta(exacto As Boolean)
@@ -53,76 +80,81 @@ Public Class GridFinder
         tiempoVisible = tiempo
     End Sub
 
+    ''' <summary>
+    ''' Replaces the default Return and F3 rather than adding to them.
+    ''' </summary>
     Public Sub IndicarTeclasBusqueda(lstKeys As List(Of Keys))
         lstTeclasBusqueda.Clear()
-        For Each k As Keys In lstKeys
-            lstTeclasBusqueda.Add(k)
+        For Each key In lstKeys
+            lstTeclasBusqueda.Add(key)
         Next
     End Sub
 
-
-    Public WriteOnly Property Grilla As DataGridView
+    Private _Grilla As DataGridView
+    Public WriteOnly Property Grilla() As DataGridView
         Set(value As DataGridView)
             _Grilla = value
-            ' This reruns the load step, which also resets visibility and the timer interval.
+            ' Rerun the load logic so the default columns are built even when the grid is assigned
+            ' after Load.
             GridFinder_Load(Nothing, Nothing)
         End Set
     End Property
 
-    ''' <summary>
-    ''' Returns the matching row index, or Nothing when no cell matches or the text is empty.
-    ''' </summary>
+#End Region
+
+#Region "Metodos Privados"
     Private Function FindGrid(StrBus As String, StartIndex As Integer)
         If StrBus.Length > 0 Then
-            Dim Found As Integer = 0
-            ' Starting at the last row wraps to the top, so the search begins at row 0.
-            If _Grilla.Rows.Cast(Of DataGridViewRow).Select(Function(x) x.Index).Max = StartIndex Then StartIndex = -1
-            For Each fila As DataGridViewRow In (From f As DataGridViewRow In _Grilla.Rows
-                                                Where f.Index > StartIndex).ToList
-                For Each cell As DataGridViewCell In (From c As DataGridViewCell In fila.Cells
-                                                      Where listaABuscar.Contains(c.ColumnIndex)).ToList
-
+            Dim indexAux = 0
+            ' When the search would start after the last row, reset to -1 so the scan wraps to the
+            ' top instead of finding nothing.
+            If _Grilla.Rows.Cast(Of DataGridViewRow)().[Select](Function(x) x.Index).Max() = StartIndex Then StartIndex = -1
+            For Each row In _Grilla.Rows.Cast(Of DataGridViewRow)().Where(Function(f) f.Index > StartIndex).ToList()
+                For Each cell In row.Cells.Cast(Of DataGridViewCell)().Where(Function(c) listaABuscar.Contains(c.ColumnIndex)).ToList()
                     If buscarExacto Then
-                        If cell.Value IsNot Nothing AndAlso cell.Value.ToString.ToLower = StrBus.ToLower Then
-                            Return fila.Index
+                        If cell.Value IsNot Nothing AndAlso cell.Value.ToString().ToLower() = StrBus.ToLower() Then
+                            Return row.Index
                         End If
-                    ElseIf cell.Value IsNot Nothing AndAlso cell.Value.ToString.ToLower.Contains(StrBus.ToLower) Then
-                        Return fila.Index
+                    Else
+                        If cell.Value IsNot Nothing Then
+                            If (cell.Value.ToString().ToLower().Contains(StrBus.ToLower())) Then
+                                Return row.Index
+                            End If
+                        End If
                     End If
                 Next
-                Found = fila.Index
+                indexAux = row.Index
             Next
-
-            ' Rows below the start were scanned with no hit, so search once more from the top;
-            ' StartIndex -1 marks a pass that already began there and ends the recursion. With 10
-            ' rows and start 7, rows 8–9 miss, Found is 9, and rows 0–9 are rescanned.
-            If Found > StartIndex AndAlso StartIndex <> -1 Then
-                StartIndex = -1
+            ' The scan reached the end without a match after starting mid-grid, so rescan from the
+            ' top; with -1 this happens at most once.
+            If indexAux > StartIndex AndAlso (StartIndex <> -1) Then
+                'si llegó hasta el final dsp del índice pero aún no buscó hasta el principio de la tabla
+                StartIndex = -1 'lo siguiente se hará hasta el final de la lista
                 Return FindGrid(StrBus, StartIndex)
             End If
         End If
-        Return Nothing
+        ' Nothing means empty text or no match; Buscar tells the two cases apart from a row index
+        ' with IsNumeric.
+        Return (Nothing)
     End Function
 
     Private Sub Buscar(index As Integer)
-        ' Restarting the timer makes the box hide a full interval after the last search.
+        ' Restarting the timer resets the auto-hide countdown on every search.
         tmrBuscar.Stop()
         tmrBuscar.Start()
 
-        Dim FilaFind = FindGrid(txtTexto.Text, index)
-        ' The selection is cleared even on a miss, so the next search starts from the top.
+        Dim res = FindGrid(txtTexto.Text, index)
         _Grilla.ClearSelection()
         _Grilla.CurrentCell = Nothing
-
-        If IsNumeric(FilaFind) Then
+        If IsNumeric(res) Then
             lblProdNoEncontrado.Visible = False
-            _Grilla.Rows(FilaFind).Selected = True
-            ' The current cell is placed in the first searched column, not in the matching cell.
-            _Grilla.CurrentCell = _Grilla.Rows(FilaFind).Cells(indexCol)
-            _Grilla.FirstDisplayedScrollingRowIndex = FilaFind
+            _Grilla.Rows(res).Selected = True
+            ' indexCol is the first searchable column and must exist in the grid.
+            _Grilla.CurrentCell = _Grilla.Rows(res).Cells(indexCol)
+            _Grilla.FirstDisplayedScrollingRowIndex = CInt(res)
         Else
             lblProdNoEncontrado.Visible = True
-            lblProdNoEncontrado.ForeColor = Color.Red
+            lblProdNoEncontrado.ForeColor = Drawing.Color.Red
         End If
     End Sub
 
@@ -130,41 +162,27 @@ Public Class GridFinder
         txtTexto.Text = ""
     End Sub
 
-    Private Sub tmrBuscar_Tick(sender As Object, e As EventArgs) Handles tmrBuscar.Tick
-        If Me.Visible AndAlso Not siempreVisible Then
-            btnSalir_Click(Nothing, Nothing)
-        End If
-    End Sub
-
-    Private Sub btnSalir_Click(sender As Object, e As EventArgs) Handles btnSalir.Click
-        Me.Visible = False
-        tmrBuscar.Stop()
-    End Sub
-
-    Private Sub GridFinder_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
-        txtTexto.Focus()
-        txtTexto.SelectAll()
-        btnSalir.Visible = Not siempreVisible
-    End Sub
-
     Private Sub txtTexto_KeyDown(sender As Object, e As KeyEventArgs) Handles txtTexto.KeyDown
         If lstTeclasBusqueda.Contains(e.KeyCode) Then
             If _Grilla.RowCount > 0 Then
-                Dim index As Integer
+                Dim ind As Integer
                 If _Grilla.SelectedCells.Count > 0 Then
-                    index = _Grilla.SelectedCells(0).RowIndex
+                    ' The search resumes after the row of the first selected cell; -1 starts from
+                    ' the first row.
+                    ind = _Grilla.SelectedCells(0).RowIndex
                 Else
-                    index = -1
+                    ind = -1
                 End If
-
-                Buscar(index)
+                Buscar(ind)
             End If
-        ElseIf e.KeyCode = Keys.Escape AndAlso Not siempreVisible Then
-            btnSalir_Click(Nothing, Nothing)
+        ElseIf e.KeyCode = Keys.Escape Then
+            If Not (siempreVisible) Then
+                btnSalir_Click(Nothing, Nothing)
+            End If
         End If
-
-        ' Raised for every key, after any search or close.
+        ' Raised for every key, after any search or hide.
         RaiseEvent TeclaPresionada(sender, e)
     End Sub
+#End Region
 
 End Class

@@ -5,14 +5,17 @@ Public Class ObjetoFilaCsv
     Public Property valor As String
 
     ''' <summary>
-    ''' All four properties are Integer or String, so edits to the copy never touch the source.
+    ''' Returns a new instance with all four properties copied, so changing either object leaves the
+    ''' other unchanged.
     ''' </summary>
     Public Function Clone() As ObjetoFilaCsv
-        Dim OFC As New ObjetoFilaCsv
-        OFC.columnaNombre = Me.columnaNombre
-        OFC.columnaOrden = Me.columnaOrden
-        OFC.filaOrden = Me.filaOrden
-        OFC.valor = Me.valor
-        Return OFC
+        Dim rta As New ObjetoFilaCsv
+        With rta
+            .columnaNombre = columnaNombre
+            .columnaOrden = columnaOrden
+            .filaOrden = filaOrden
+            .valor = valor
+        End With
+        Return rta
     End Function
 End Class
