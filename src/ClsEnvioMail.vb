@@ -381,8 +381,8 @@ Public Class ClsEnvioMail
 
     ''' <summary>
     ''' Shallow copy. The clone shares cliente, mail, the Adjuntos list and the Gmail service with
-    ''' the original, so a send on one clears To and attachments for the other. Copying ServiceGmail
-    ''' reads its getter, which builds the credential if it is still unset.
+    ''' the original, so a send on one clears To and attachments for the other. The service is copied
+    ''' as it stands, so cloning never builds a credential.
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
         Dim cls As ClsEnvioMail = New ClsEnvioMail With {
@@ -396,7 +396,7 @@ Public Class ClsEnvioMail
             .Adjuntos = Me.Adjuntos,
             .FechaActual = Me.FechaActual,
             .Token = Me.Token,
-            .ServiceGmail = Me.ServiceGmail,
+            .ServiceGmail = Me._ServiceGmail,
             .RefreshToken = Me.RefreshToken,
             .ExpiryToken = Me.ExpiryToken,
             .ClientId = Me.ClientId,
