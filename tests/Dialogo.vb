@@ -30,4 +30,28 @@ Public Module Dialogo
     Public Sub Evento(destino As Control, metodo As String, args As EventArgs)
         destino.GetType().GetMethod(metodo, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {args.GetType()}, Nothing).Invoke(destino, {args})
     End Sub
+
+    ''' <summary>
+    ''' Answers the next window that opens (a dialog, message box or file dialog the code under test
+    ''' shows) by running the given steps on it.
+    ''' </summary>
+    Public Sub Responder(pasos As Action(Of Form))
+        Dim abiertos = Application.OpenForms.Cast(Of Form).ToList()
+        Dim reloj As New Timer With {.Interval = 50}
+        AddHandler reloj.Tick, Sub()
+                                   Dim nuevo = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso Not abiertos.Contains(f))
+                                   If nuevo Is Nothing Then Return
+                                   reloj.Dispose()
+                                   pasos(nuevo)
+                               End Sub
+        reloj.Start()
+    End Sub
+
+    Public Function Buscar(Of T As Control)(contenedor As Control) As T
+        For Each hijo As Control In contenedor.Controls
+            Dim hallado = If(TypeOf hijo Is T, CType(hijo, T), Buscar(Of T)(hijo))
+            If hallado IsNot Nothing Then Return hallado
+        Next
+        Return Nothing
+    End Function
 End Module
