@@ -489,7 +489,7 @@ Public Class FuncUtiles
 
         If Len(Texto) = 0 Then Return Texto
         For pos = 1 To Len(SinAcentos)
-            Texto = Replace(Texto, Mid$(SinAcentos, pos, 1), Mid$(Normal, pos, 1), , -1, vbTextCompare)
+            Texto = Replace(Texto, Mid$(SinAcentos, pos, 1), Mid$(Normal, pos, 1), , -1, vbBinaryCompare)
         Next pos
 
         Return Texto
@@ -586,7 +586,7 @@ Public Class FuncUtiles
             Dim allPattern = String.Join("|", emoticonPatterns)
             result = Regex.Replace(result, allPattern, "", RegexOptions.IgnoreCase)
             ' Remover caracteres especiales (puedes ajustar el rango si necesitas conservar alguno)
-            result = Regex.Replace(result, "[^\p{L}\p{N}\s\.\,\;\:\!\?\-\_\(\)\[\]\{\}\'\""]", "")
+            result = Regex.Replace(result, "[^\p{L}\p{N}\s\.\,\;\:\!\?\-_\(\)\[\]\{\}\'\""]", "")
             ' Remover espacios extra
             result = Regex.Replace(result, "\s+", " ").Trim()
             Return result
@@ -766,7 +766,7 @@ Public Class FuncUtiles
 
         If parteDecimal = 0 Then
             pesos += " cero centavos"
-        ElseIf parteDecimal = 10 Then
+        ElseIf parteDecimal = 1 Then
             pesos += " un centavo"
         ElseIf parteDecimal < 1 AndAlso parteDecimal > 0 Then
             pesos += " cero "
@@ -1337,7 +1337,7 @@ Public Class FuncUtiles
             End If
         Next
 
-        If ControlarCantDecimales(JulioCesarADecimal(jc), 2) Then
+        If ControlarCantDecimales(JulioCesarADecimal(jc), 3) Then
             Return False
         Else
             Return True
@@ -1437,7 +1437,7 @@ Public Class FuncUtiles
 
         Using ms As New MemoryStream(Convert.FromBase64String(base64))
             Dim result As Integer = Convert.ToInt32(ms.Length)
-            Dim bytes(result) As Byte
+            Dim bytes(result - 1) As Byte
             ms.Read(bytes, 0, result)
             ms.Flush()
             ms.Close()
@@ -1823,8 +1823,6 @@ Public Class FuncUtiles
     ''' the new-row placeholder. Header texts go in row 1 and data starts at row 2.
     ''' </summary>
     Private Shared Sub DataGridView2ExcelFile(ByVal dgv As DataGridView, filePath As String)
-        ' Configuración inicial
-        ExcelPackage.LicenseContext = OfficeOpenXml.LicenseContext.Commercial
 
         ' Manejo de archivos con using para liberar recursos
         Using pckg As New ExcelPackage(New FileInfo(filePath))
@@ -3405,7 +3403,7 @@ Public Class FuncUtiles
                 desde = desde.AddDays(-1)
             End While
             'Obtengo el último día de la semana
-            While hasta.DayOfWeek <> PrimerDiaSemana - 1
+            While hasta.DayOfWeek <> (PrimerDiaSemana + 6) Mod 7
                 hasta = hasta.AddDays(+1)
             End While
 

@@ -1,8 +1,8 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Drives a form the way a user would: shows it modally, runs the given steps once it is on
-''' screen, and returns what ShowDialog returned.
+''' Drives forms the way a user would: shows them modally, runs the given steps once they are on
+''' screen, presses keys and answers the windows they open.
 ''' </summary>
 Public Module Dialogo
     Public Function Mostrar(form As Form, pasos As Action(Of Form)) As DialogResult
@@ -31,27 +31,69 @@ Public Module Dialogo
         destino.GetType().GetMethod(metodo, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {args.GetType()}, Nothing).Invoke(destino, {args})
     End Sub
 
+    ''' <summary>Captions of the windows answered through Responder, in order.</summary>
+    Public ReadOnly Vistos As New List(Of String)
+
     ''' <summary>
-    ''' Answers the next window that opens (a dialog, message box or file dialog the code under test
-    ''' shows) by running the given steps on it.
+    ''' Answers the next windows that open (dialogs, message boxes or file dialogs the code under
+    ''' test shows), one step each, in order.
     ''' </summary>
-    Public Sub Responder(pasos As Action(Of Form))
+    Public Sub Responder(ParamArray pasos As Action(Of Form)())
+        If pasos.Length = 0 Then Return
         Dim abiertos = Application.OpenForms.Cast(Of Form).ToList()
         Dim reloj As New Timer With {.Interval = 50}
         AddHandler reloj.Tick, Sub()
                                    Dim nuevo = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso Not abiertos.Contains(f))
                                    If nuevo Is Nothing Then Return
                                    reloj.Dispose()
-                                   pasos(nuevo)
+                                   Vistos.Add(nuevo.Text)
+                                   Responder(pasos.Skip(1).ToArray())
+                                   pasos(0)(nuevo)
                                End Sub
         reloj.Start()
     End Sub
 
-    Public Function Buscar(Of T As Control)(contenedor As Control) As T
-        For Each hijo As Control In contenedor.Controls
-            Dim hallado = If(TypeOf hijo Is T, CType(hijo, T), Buscar(Of T)(hijo))
-            If hallado IsNot Nothing Then Return hallado
-        Next
-        Return Nothing
+    ''' <summary>Presses the button with that caption (a message box's OK, Yes, Cancel...).</summary>
+    Public Function Pulsar(boton As String) As Action(Of Form)
+        Return Sub(f) Todos(Of Button)(f).First(Function(b) b.Text = boton AndAlso b.Visible).PerformClick()
     End Function
+
+    ''' <summary>Answers a file dialog with the given path.</summary>
+    Public Function Elegir(ruta As String) As Action(Of Form)
+        Return Sub(f)
+                   Todos(Of ComboBox)(f).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = ruta
+                   Todos(Of Button)(f).First(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick()
+               End Sub
+    End Function
+
+    Public Function Todos(Of T As Control)(contenedor As Control) As List(Of T)
+        Dim lista = contenedor.Controls.OfType(Of T).ToList()
+        For Each hijo As Control In contenedor.Controls
+            lista.AddRange(Todos(Of T)(hijo))
+        Next
+        Return lista
+    End Function
+
+    Public Function Buscar(Of T As Control)(contenedor As Control) As T
+        Return Todos(Of T)(contenedor).FirstOrDefault()
+    End Function
+
+    ''' <summary>Runs the steps while a plain form is on screen, as a caller's window would be.</summary>
+    Public Sub EnPantalla(pasos As Action)
+        Mostrar(New Form, Sub() pasos())
+    End Sub
 End Module
+
+''' <summary>
+''' Runs a test in the Argentine culture the library is written for (decimal comma, Spanish month
+''' names). FuncUtiles reads its separators once, so every test that reaches it carries this.
+''' </summary>
+Public Class CulturaArgentina
+    Inherits Xunit.Sdk.BeforeAfterTestAttribute
+
+    Public Overrides Sub Before(metodo As Reflection.MethodInfo)
+        Dim cultura As New Globalization.CultureInfo("es-AR")
+        Globalization.CultureInfo.DefaultThreadCurrentCulture = cultura
+        Threading.Thread.CurrentThread.CurrentCulture = cultura
+    End Sub
+End Class
