@@ -2267,8 +2267,15 @@ Public Class FuncUtiles
 
         ' ******************************************
         ' ***** CONEXION CON EL ARCHIVO EXCEL ******
-        Dim oledbConn As New OleDbConnection()
+        Dim oledbConn As OleDbConnection
         Dim sTabla As String
+        ' Where OLE DB itself is missing, even creating the connection fails: same message path.
+        Try
+            oledbConn = New OleDbConnection()
+        Catch ex As Exception
+            MessageBox.Show(ex.Message)
+            Return Nothing
+        End Try
 
         ' Archivos: *.xls
         ' Archivos: *.xlsb

@@ -80,6 +80,8 @@ Public Module Dialogo
 
     ''' <summary>Runs the steps while a plain form is on screen, as a caller's window would be.</summary>
     Public Sub EnPantalla(pasos As Action)
+        ' The export dialogs open on the desktop folder, which a user session has.
+        IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Desktop))
         Mostrar(New Form, Sub() pasos())
     End Sub
 End Module
