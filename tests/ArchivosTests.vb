@@ -1,7 +1,6 @@
 Imports System.IO
 Imports OfficeOpenXml
 
-<CulturaArgentina>
 Public Class ExportacionesTests
     Implements IDisposable
 

@@ -13,27 +13,37 @@ Public Class ClsEnvioMailTests
     <Fact>
     Public Sub PorSmtpLlegaConAdjuntoYCopiasOcultasYElSegundoEnvioVaSinElAdjunto()
         Using servidor As New ServidorSmtp
-            Dim envio = PorSmtp(servidor)
-            envio.Destinatario = "cliente@destino.test"
-            envio.Asunto = "Factura 0001"
-            envio.CuerpoMensaje = "Adjuntamos su factura."
-            envio.bccDestinatario = "a@x.test;b@x.test"
-            envio.Adjuntos.Add(Adjunto("factura.txt"))
-            Assert.True(envio.SendMail(), envio.msgError)
+            Dim mje As String = ""
+            Dim envio = FuncUtiles.CrearMail("ventas@empresa.test", "ventas", "clave", "127.0.0.1", servidor.Puerto, "Ventas", False, mje)
+            FuncUtiles.AgregarAdjuntoAMail(envio, Text.Encoding.UTF8.GetBytes("%PDF"), "factura.pdf", "", "factura")
+            Assert.True(FuncUtiles.EnviarMail(envio, "cliente@destino.test", "Factura 0001", "Adjuntamos su factura.", False, "a@x.test;b@x.test"), envio.msgError)
             Assert.Equal("", envio.msgError)
-
-            envio.Asunto = "Recordatorio"
-            Assert.True(envio.SendMail(), envio.msgError)
+            Assert.True(FuncUtiles.EnviarMail(envio, "otro@destino.test", "Recordatorio", "<b>Vence hoy</b>", True), envio.msgError)
 
             Dim primero = servidor.Mensajes(0), segundo = servidor.Mensajes(1)
             Assert.Equal({"cliente@destino.test", "a@x.test", "b@x.test"}, primero.Destinatarios)
             Assert.Equal("Factura 0001", primero.Mensaje.Subject)
             Assert.Equal("Ventas", primero.Mensaje.From.Mailboxes.Single().Name)
             Assert.Contains("Adjuntamos su factura.", primero.Mensaje.TextBody)
-            Assert.Equal({"factura.txt"}, primero.Mensaje.Attachments.Select(Function(a) a.ContentDisposition.FileName))
+            Dim adjunto = primero.Mensaje.Attachments.Single()
+            Assert.Equal("factura.pdf", adjunto.ContentDisposition.FileName)
+            Assert.Equal("application/pdf", adjunto.ContentType.MimeType)
+            Assert.Equal("factura", adjunto.ContentId)
             Assert.Equal("Recordatorio", segundo.Mensaje.Subject)
+            Assert.Contains("<b>Vence hoy</b>", segundo.Mensaje.HtmlBody)
             Assert.Empty(segundo.Mensaje.Attachments)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub SinRemitenteCompletoNoHayEnvioYSeDiceElMotivo()
+        Dim mje As String = ""
+        Assert.Null(FuncUtiles.CrearMail("a@x.test", "a", "clave", "127.0.0.1", 0, "A", False, mje))
+        Assert.Contains("remitente", mje)
+        Assert.Null(FuncUtiles.CrearMailWithAuthGmail("a@x.test", "A", "", "secreto", "token", "", Date.Now, Date.Now, mje))
+        Assert.Contains("Gmail", mje)
+        Assert.False(FuncUtiles.EnviarMail(Nothing, "a@x.test", "Asunto", "Cuerpo", False))
+        Assert.Equal({"image/tiff", "text/plain", "application/octet-stream"}, {FuncUtiles.getMediaFormat("foto.TIFF"), FuncUtiles.getMediaFormat("a.txt"), FuncUtiles.getMediaFormat("foto.jpeg")})
     End Sub
 
     <Fact>
@@ -97,11 +107,9 @@ Public Class ClsEnvioMailGmailTests
 
     <Fact>
     Public Sub ConElTokenVigenteEntregaElMensajeCompleto()
-        Dim envio = PorGmail(Vence.AddMinutes(-1))
-        envio.IsBodyHtml = True
-        envio.bccDestinatario = "a@x.test;b@x.test"
-        envio.Adjuntos.Add(New Attachment(New MemoryStream(Text.Encoding.UTF8.GetBytes("contenido")), "factura.txt"))
-        Assert.True(envio.SendMail(), envio.msgError)
+        Dim envio = FuncUtiles.CrearMailWithAuthGmail("ventas@empresa.test", "Ventas", "id-cliente", "secreto", "token-guardado", "token-renovacion", Vence, Vence.AddMinutes(-1))
+        FuncUtiles.AgregarAdjuntoAMail(envio, Text.Encoding.UTF8.GetBytes("contenido"), "factura.txt", "")
+        Assert.True(FuncUtiles.EnviarMail(envio, "cliente@destino.test", "Factura 0001", "<p>Adjuntamos su factura.</p>", True, "a@x.test;b@x.test"), envio.msgError)
         Assert.False(envio.SaveCredential)
 
         Dim mensaje = MimeKit.MimeMessage.Load(Directory.GetFiles(salida, "*.eml").Single())

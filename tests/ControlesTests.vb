@@ -13,7 +13,6 @@ Public Class Rubro
     End Function
 End Class
 
-<CulturaArgentina>
 Public Class ListasDesplegablesTests
     Private Shared Function Rubros() As List(Of Rubro)
         Return New List(Of Rubro) From {
@@ -113,7 +112,6 @@ Public Class ListasDesplegablesTests
     End Sub
 End Class
 
-<CulturaArgentina>
 Public Class ProgresoYBusquedaTests
     Private Shared Function Barra() As Form
         Return Application.OpenForms.Cast(Of Form).Last(Function(f) f.Controls.OfType(Of ProgressBar).Any())

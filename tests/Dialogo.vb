@@ -1,4 +1,5 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+<Assembly: CulturaArgentina>
 
 ''' <summary>
 ''' Drives forms the way a user would: shows them modally, runs the given steps once they are on
@@ -88,7 +89,7 @@ End Module
 
 ''' <summary>
 ''' Runs a test in the Argentine culture the library is written for (decimal comma, Spanish month
-''' names). FuncUtiles reads its separators once, so every test that reaches it carries this.
+''' names). FuncUtiles reads its separators once, so it applies to every test of the assembly.
 ''' </summary>
 Public Class CulturaArgentina
     Inherits Xunit.Sdk.BeforeAfterTestAttribute

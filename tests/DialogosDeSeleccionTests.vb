@@ -1,4 +1,3 @@
-<CulturaArgentina>
 Public Class FrmIngresarDobleTests
     Private Shared Function Clientes() As List(Of Rubro)
         Return New List(Of Rubro) From {New Rubro With {.Id = 1, .Nombre = "Ana"}, New Rubro With {.Id = 2, .Nombre = "Eva"}}
@@ -72,7 +71,6 @@ Public Class FrmIngresarDobleTests
     End Sub
 End Class
 
-<CulturaArgentina>
 Public Class DlgArbolTests
     Private Shared ReadOnly Ferreteria As New Rubro With {.Id = 1, .Nombre = "Ferretería", .Orden = "1"}
 

@@ -1,4 +1,3 @@
-<CulturaArgentina>
 Public Class DocumentosTests
     <Fact>
     Public Sub FacturasYRecibosConPuntoDeVentaGuionYNumero()
@@ -65,7 +64,6 @@ Public Class DocumentosTests
     End Sub
 End Class
 
-<CulturaArgentina>
 Public Class TextosTests
     <Fact>
     Public Sub LimpiarYFormarTextos()
@@ -120,7 +118,6 @@ Public Class TextosTests
     End Sub
 End Class
 
-<CulturaArgentina>
 Public Class ImportesTests
     <Theory>
     <InlineData("0", "")>
@@ -196,7 +193,6 @@ Public Class ImportesTests
     End Sub
 End Class
 
-<CulturaArgentina>
 Public Class FechasYRutasTests
     <Fact>
     Public Sub RangosDeFechas()

@@ -1,7 +1,6 @@
 Imports System.Drawing.Imaging
 Imports System.IO
 
-<CulturaArgentina>
 Public Class ImagenesTests
     Private Shared Function Cuadro(ancho As Integer, alto As Integer, color As Color) As Bitmap
         Return FuncUtiles.DrawImageColor(color, ancho, alto)

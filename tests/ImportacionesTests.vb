@@ -1,6 +1,5 @@
 Imports System.IO
 
-<CulturaArgentina>
 Public Class ImportacionesTests
     Implements IDisposable
 
@@ -99,7 +98,6 @@ Public Class ImportacionesTests
     End Sub
 End Class
 
-<CulturaArgentina>
 Public Class AvisosTests
     <Fact>
     Public Sub FuncionNoHabilitadaImpresoraYRespaldo()
