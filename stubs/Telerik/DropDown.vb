@@ -7,15 +7,10 @@ Namespace WinControls.UI
 
     Public Enum SizingMode
         None
-        RightBottom
-        UpDown
         UpDownAndRightBottom
     End Enum
 
     Public Class RadListDataItem
-        Public Sub New()
-        End Sub
-
         Public Sub New(text As String, Optional value As Object = Nothing)
             Me.Text = text
             Me.Value = value

@@ -51,7 +51,7 @@ Namespace WinControls.UI
 
         Public ReadOnly Property RichTextBoxElement As RadRichTextEditorElement
         Public Property DocumentInheritsDefaultStyleSettings As Boolean
-        Public Property ParagraphSpacingAfter As Double
+        Private espacioTrasParrafo As Double
 
         Public Property Document As RadDocument
             Get
@@ -66,7 +66,7 @@ Namespace WinControls.UI
         End Property
 
         Public Sub ChangeParagraphSpacingAfter(spacingAfter As Double)
-            ParagraphSpacingAfter = spacingAfter
+            espacioTrasParrafo = spacingAfter
         End Sub
 
         Private Sub texto_TextChanged(sender As Object, e As EventArgs) Handles texto.TextChanged
