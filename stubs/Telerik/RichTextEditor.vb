@@ -51,7 +51,6 @@ Namespace WinControls.UI
 
         Public ReadOnly Property RichTextBoxElement As RadRichTextEditorElement
         Public Property DocumentInheritsDefaultStyleSettings As Boolean
-        Private espacioTrasParrafo As Double
 
         Public Property Document As RadDocument
             Get
@@ -65,8 +64,8 @@ Namespace WinControls.UI
             End Set
         End Property
 
+        ''' <summary>Paragraph spacing only affects rendering, which this stand-in does not rebuild.</summary>
         Public Sub ChangeParagraphSpacingAfter(spacingAfter As Double)
-            espacioTrasParrafo = spacingAfter
         End Sub
 
         Private Sub texto_TextChanged(sender As Object, e As EventArgs) Handles texto.TextChanged
