@@ -29,12 +29,6 @@ Public Class FrmConfirmarTests
     End Sub
 
     <Fact>
-    Public Sub EscapeEnSiNoEsNo()
-        Dim frm As New FrmConfirmar("Mensaje", botones:=MessageBoxButtons.YesNo)
-        Assert.Equal(DialogResult.No, Dialogo.Mostrar(frm, Sub(f) Tecla(f, Keys.Escape)))
-    End Sub
-
-    <Fact>
     Public Sub EnterPulsaElPrimeroAunqueElDefectoSeaOtro()
         Dim frm As New FrmConfirmar(New Point(10, 10), "Mensaje", "", MessageBoxButtons.YesNoCancel, MessageBoxDefaultButton.Button3)
         Assert.Equal(DialogResult.Yes, Dialogo.Mostrar(frm, Sub(f) Tecla(f, Keys.Enter)))

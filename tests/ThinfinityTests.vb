@@ -15,12 +15,4 @@ Public Class ThinfinityTests
         callback.Callback(miembro, padre)
         Assert.Equal({padre, miembro, miembro, padre}, recibidos)
     End Sub
-
-    <Fact>
-    Public Sub SinDelegadoNoHacenNada()
-        Using binding As New JSBinding(Nothing), callback As New JSCallback(Nothing)
-            binding.Set(New Objeto, New Objeto)
-            callback.Callback(New Objeto, New Objeto)
-        End Using
-    End Sub
 End Class

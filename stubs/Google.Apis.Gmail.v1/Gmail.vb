@@ -65,7 +65,7 @@ Namespace Global.Google.Apis.Gmail.v1
                     usuario = userId
                 End Sub
 
-                ''' <summary>Delivers the message into the outbox folder and returns it with its new Id.</summary>
+                ''' <summary>Delivers the message into the outbox folder and returns it.</summary>
                 Public Function Execute() As Data.Message
                     Dim carpeta = Environment.GetEnvironmentVariable(GmailService.VariableCarpetaSalida)
                     If String.IsNullOrEmpty(carpeta) OrElse Not Directory.Exists(carpeta) Then
@@ -73,9 +73,8 @@ Namespace Global.Google.Apis.Gmail.v1
                     End If
                     Dim base64 = mensaje.Raw.Replace("-", "+").Replace("_", "/")
                     base64 &= New String("="c, (4 - base64.Length Mod 4) Mod 4)
-                    Dim id = Guid.NewGuid().ToString("N")
-                    File.WriteAllBytes(Path.Combine(carpeta, id & ".eml"), Convert.FromBase64String(base64))
-                    Return New Data.Message With {.Id = id, .Raw = mensaje.Raw}
+                    File.WriteAllBytes(Path.Combine(carpeta, Guid.NewGuid().ToString("N") & ".eml"), Convert.FromBase64String(base64))
+                    Return mensaje
                 End Function
             End Class
         End Class
@@ -83,7 +82,6 @@ Namespace Global.Google.Apis.Gmail.v1
 
     Namespace Data
         Public Class Message
-            Public Property Id As String
             Public Property Raw As String
         End Class
     End Namespace

@@ -144,12 +144,7 @@ Public Class Range
         End Set
     End Property
 
-    Public Property Value As Object
-        Get
-            Dim valor As Object = Nothing
-            Hoja.Valores.TryGetValue(Tuple.Create(Fila1, Columna1), valor)
-            Return valor
-        End Get
+    Public WriteOnly Property Value As Object
         Set(value As Object)
             For Each celda In Celdas()
                 If value Is Nothing Then Hoja.Valores.Remove(celda) Else Hoja.Valores(celda) = value
@@ -157,10 +152,7 @@ Public Class Range
         End Set
     End Property
 
-    Public Property NumberFormat As Object
-        Get
-            Return If(EsHojaEntera, Hoja.FormatoGeneral, Nothing)
-        End Get
+    Public WriteOnly Property NumberFormat As Object
         Set(value As Object)
             If EsHojaEntera Then
                 Hoja.FormatoGeneral = value
@@ -191,19 +183,14 @@ End Class
 
 Public Class Font
     Private ReadOnly rango As Range
-    Private _bold As Boolean
 
     Friend Sub New(rango As Range)
         Me.rango = rango
     End Sub
 
-    Public Property Bold As Object
-        Get
-            Return _bold
-        End Get
+    Public WriteOnly Property Bold As Object
         Set(value As Object)
-            _bold = CBool(value)
-            rango.MarcarNegrita(_bold)
+            rango.MarcarNegrita(CBool(value))
         End Set
     End Property
 End Class

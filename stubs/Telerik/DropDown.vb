@@ -6,7 +6,6 @@ Imports Telerik.WinControls.UI.Data
 Namespace WinControls.UI
 
     Public Enum SizingMode
-        None
         UpDownAndRightBottom
     End Enum
 
