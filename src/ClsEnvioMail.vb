@@ -334,8 +334,8 @@ Public Class ClsEnvioMail
             ' Only one To address is kept per send. Destinatario is added as a single address.
             .[To].Clear()
             .[To].Add(Destinatario)
+            .Bcc.Clear()
             If bccDestinatario.Length > 0 Then
-                .Bcc.Clear()
                 Dim addresses As String() = bccDestinatario.Split(";"c)
                 For Each address As String In addresses
                     .Bcc.Add(address)
@@ -369,8 +369,8 @@ Public Class ClsEnvioMail
             Return False
         Finally
             ' Runs after both success and failure. The attachment list is dropped and To is
-            ' cleared, so the next send starts without them. Subject, Body and Bcc stay on the
-            ' shared MailMessage.
+            ' cleared, so the next send starts without them. Subject and Body stay on the shared
+            ' MailMessage; Bcc is set anew by each send.
             Adjuntos = Nothing
             mail.Attachments.Clear()
             mail.To.Clear()

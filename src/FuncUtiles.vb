@@ -340,10 +340,10 @@ Public Class FuncUtiles
 
         Dim ruc_reverse As String = InvertirCadena(EliminarNoDigitos(ruc))
         For Each c As Char In ruc_reverse
-            total += (Convert.ToInt32(c) - Asc("0"c)) * k
             If k > base Then
                 k = 2
             End If
+            total += (Convert.ToInt32(c) - Asc("0"c)) * k
 
             k += 1
         Next
@@ -369,7 +369,7 @@ Public Class FuncUtiles
                 res += c
 
             Else
-                res += CDbl(Asc(c))
+                res &= CDbl(Asc(c))
             End If
         Next c
         Return res
@@ -430,23 +430,24 @@ Public Class FuncUtiles
 
     ''' <summary>
     ''' Breaks text into lines at spaces. The length test is made against all the text built so
-    ''' far, not the current line, and the limit doubles after each break: with Tam = 10, breaks
-    ''' fall once the text passes 10, then 20, then 40 characters. A word that already holds a
-    ''' line break also doubles the limit.
+    ''' far, and each break moves the limit to Tam characters past the new line's start, so each
+    ''' line holds at most Tam characters besides its trailing space. A word that already holds a
+    ''' line break moves the limit the same way from its last break.
     ''' </summary>
     Public Shared Function cutString(ByVal Texto As String, ByVal Tam As Integer) As String
 
         Dim salida As String = ""
+        Dim tamLinea As Integer = Tam
 
         For Each palabra As String In Texto.Split(" ")
 
             If palabra.Contains(vbCrLf) Then
-                Tam = Tam + Tam
+                Tam = salida.Length + palabra.LastIndexOf(vbCrLf) + vbCrLf.Length + tamLinea
             End If
 
             If (salida & palabra).Length > Tam Then
                 salida &= vbCrLf
-                Tam = Tam + Tam
+                Tam = salida.Length + tamLinea
             End If
 
             salida &= palabra & " "
@@ -1108,7 +1109,7 @@ Public Class FuncUtiles
         End If
 
         Dim PalabrasABuscar As String()
-        PalabrasABuscar = ABuscar.Split(separador)
+        PalabrasABuscar = ABuscar.Split({separador}, StringSplitOptions.None)
 
         For Each palabra In PalabrasABuscar
             If Not Texto.ToLower.Contains(palabra.ToLower) Then
@@ -1269,14 +1270,16 @@ Public Class FuncUtiles
     End Function
 
     ''' <summary>
-    ''' Decodes a code back to a number. "," is kept and every other character goes through
-    ''' numJulioCesar. The text becomes a Decimal under the current culture, so "," is read as
-    ''' the decimal separator only where the culture uses it.
+    ''' Decodes a code back to a number. "," and "." are kept as ",", the negative sign is kept,
+    ''' and every other character goes through numJulioCesar. The text becomes a Decimal under the
+    ''' current culture, so "," is read as the decimal separator only where the culture uses it.
     ''' </summary>
     Public Shared Function JulioCesarADecimal(ByVal jc As String) As Decimal
         Dim salida As String = ""
         For Each c As Char In jc.ToLower
-            If c = "," Then
+            If c = "," Or c = "." Then
+                salida &= ","
+            ElseIf c = SignoNegativo Then
                 salida &= c
             Else
                 salida &= numJulioCesar(c).ToString.Trim
@@ -2267,15 +2270,8 @@ Public Class FuncUtiles
 
         ' ******************************************
         ' ***** CONEXION CON EL ARCHIVO EXCEL ******
-        Dim oledbConn As OleDbConnection
+        Dim oledbConn As New OleDbConnection()
         Dim sTabla As String
-        ' Where OLE DB itself is missing, even creating the connection fails: same message path.
-        Try
-            oledbConn = New OleDbConnection()
-        Catch ex As Exception
-            MessageBox.Show(ex.Message)
-            Return Nothing
-        End Try
 
         ' Archivos: *.xls
         ' Archivos: *.xlsb
@@ -3172,7 +3168,7 @@ Public Class FuncUtiles
             limCaractSep = ","
         End If
 
-        Dim lFilas As IEnumerable(Of String) = From fila As DataGridViewRow In dgv.Rows Select (String.Join(separador, From c As DataGridViewCell In fila.Cells Order By c.ColumnIndex Select If(Not utilizaSeparador, c.Value, c.Value.ToString.Replace(separador, limCaractSep))))
+        Dim lFilas As IEnumerable(Of String) = From fila As DataGridViewRow In dgv.Rows Select (String.Join(separador, From c As DataGridViewCell In fila.Cells Order By c.ColumnIndex Select If(Not utilizaSeparador, c.Value, Convert.ToString(c.Value).Replace(separador, limCaractSep))))
 
         Dim strFila As String = String.Join(vbCrLf, lFilas)
 
@@ -3706,7 +3702,7 @@ Public Class FuncUtiles
         End If
 
         If Not EsCCValido Then
-            If sTarjeta.Substring(0, 4) = "5895" AndAlso sTarjeta.Length = 16 Then
+            If sTarjeta.Length = 16 AndAlso sTarjeta.Substring(0, 4) = "5895" Then
                 Return True
             End If
         End If

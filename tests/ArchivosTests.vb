@@ -130,7 +130,7 @@ Public Class ExportacionesTests
             New ObjetoFilaCsv With {.columnaNombre = "Codigo", .columnaOrden = 1, .filaOrden = 2, .valor = "003"}}
         Assert.Equal("Codigo;Nombre" & vbCrLf & "001;Tornillo" & vbCrLf & vbCrLf & "003", FuncUtiles.CrearArchivoCsv(celdas, "", False, "", ""))
         Assert.Equal("001,Tornillo,12.5,x" & vbCrLf & "002,Tuerca ""M8""; zincada,3,y", FuncUtiles.CrearArchivoCsv(Grilla(), ",", False, "", ""))
-        Assert.Equal("001;Tornillo;12,5;x" & vbCrLf & "002;Tuerca ""M8"". zincada;3;y", FuncUtiles.CrearArchivoCsv(Grilla(), ";", False, "", ""))
+        Assert.Equal("001;Tornillo;12,5;x" & vbCrLf & "002;Tuerca ""M8"". zincada;3;y" & vbCrLf & ";;;", FuncUtiles.CrearArchivoCsv(Grilla(True), ";", False, "", ""))
 
         EnPantalla(Sub()
                        Responder(Pulsar("OK"), Elegir(Ruta("precios")), Pulsar("OK"))

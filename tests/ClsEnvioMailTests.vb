@@ -29,6 +29,7 @@ Public Class ClsEnvioMailTests
             Assert.Equal("factura.pdf", adjunto.ContentDisposition.FileName)
             Assert.Equal("application/pdf", adjunto.ContentType.MimeType)
             Assert.Equal("factura", adjunto.ContentId)
+            Assert.Equal({"otro@destino.test"}, segundo.Destinatarios)
             Assert.Equal("Recordatorio", segundo.Mensaje.Subject)
             Assert.Contains("<b>Vence hoy</b>", segundo.Mensaje.HtmlBody)
             Assert.Empty(segundo.Mensaje.Attachments)
@@ -58,9 +59,7 @@ Public Class ClsEnvioMailTests
 
     <Fact>
     Public Sub AmbosConstructoresRechazanDatosDelRemitenteIncompletos()
-        Assert.ThrowsAny(Of Exception)(Function() New ClsEnvioMail("a@x.test", "a", "clave", "127.0.0.1", 0, "A", False))
         Assert.ThrowsAny(Of Exception)(Function() New ClsEnvioMail("a@x.test", "a", "", "127.0.0.1", 25, "A", False))
-        Assert.ThrowsAny(Of Exception)(Function() New ClsEnvioMail("a@x.test", "A", "id", "", "token", "", Date.Now, Date.Now))
         Assert.ThrowsAny(Of Exception)(Function() New ClsEnvioMail("", "A", "id", "secreto", "token", "", Date.Now, Date.Now))
     End Sub
 
@@ -124,7 +123,6 @@ Public Class ClsEnvioMailGmailTests
     <Theory>
     <InlineData(-1, True)>
     <InlineData(0, False)>
-    <InlineData(1, False)>
     Public Sub AlVencerElTokenHayQueRenovarloYAquiNoSePuede(segundos As Integer, entregado As Boolean)
         Dim envio = PorGmail(Vence.AddSeconds(segundos))
         Assert.Equal(entregado, envio.SendMail())

@@ -33,6 +33,8 @@ Public Class DocumentosTests
     <Fact>
     Public Sub RucConDigitoVerificador()
         Assert.Equal(6, FuncUtiles.GetDigitoVerificador("123"))
+        Assert.Equal(5, FuncUtiles.GetDigitoVerificador("12345678901"))
+        Assert.True(FuncUtiles.RUCValido("A1234567-3"))
         Assert.True(FuncUtiles.RUCValido("4500100-6"))
         Assert.True(FuncUtiles.RUCValido("4500 100-6"))
         Assert.False(FuncUtiles.RUCValido("4500100-5"))
@@ -46,6 +48,7 @@ Public Class DocumentosTests
         Assert.False(FuncUtiles.EsCCValido("4111 1111 1111 1112"))
         Assert.False(FuncUtiles.EsCCValido("0000 0000"))
         Assert.True(FuncUtiles.EsCCValido("5895000000000001"))
+        Assert.False(FuncUtiles.EsCCValido("123"))
     End Sub
 
     <Fact>
@@ -67,7 +70,7 @@ End Class
 Public Class TextosTests
     <Fact>
     Public Sub LimpiarYFormarTextos()
-        Assert.Equal("uno dos " & vbCrLf & "tres " & vbCrLf & "cuatro", FuncUtiles.cutString("uno dos tres cuatro", 8))
+        Assert.Equal("aaaa bbbb " & vbCrLf & "cccc dddd " & vbCrLf & "eeee ffff " & vbCrLf & "gggg hhhh", FuncUtiles.cutString("aaaa bbbb cccc dddd eeee ffff gggg hhhh", 10))
         Assert.Equal("abc...", FuncUtiles.TruncarTexto("abcdefghij", 6, "..."))
         Assert.Equal("abcdef", FuncUtiles.TruncarTexto("abcdefg", 6, "..."))
         Assert.Equal("abc", FuncUtiles.TruncarTexto("abc", 0))
@@ -84,6 +87,7 @@ Public Class TextosTests
         Assert.True(FuncUtiles.ContienePalabras("Tornillo largo de acero", "ACERO torn"))
         Assert.False(FuncUtiles.ContienePalabras("Tornillo largo", "tuerca"))
         Assert.True(FuncUtiles.ContienePalabras("Tornillo;largo", "largo|torn", "|"))
+        Assert.True(FuncUtiles.ContienePalabras("grande-rojo", "rojo, grande", ", "))
         Assert.Equal(12, FuncUtiles.ParteNumerica("12abc"))
         Assert.Equal(0, FuncUtiles.ParteNumerica("abc12"))
         Assert.Equal("HOLA_MUNDO", FuncUtiles.ConvertStringToUppercaseAndUnderscore("hola mundo"))
@@ -177,6 +181,8 @@ Public Class ImportesTests
         Assert.Equal("JU,OR", FuncUtiles.codJulioCesar(Decimal.Parse("12,50")))
         Assert.Equal("-J", FuncUtiles.codJulioCesar(-1D))
         Assert.Equal(12.5D, FuncUtiles.JulioCesarADecimal("ju,or"))
+        Assert.Equal(-7.25D, FuncUtiles.JulioCesarADecimal(FuncUtiles.codJulioCesar(-7.25D)))
+        Assert.True(FuncUtiles.JulioCesarValido("JU.O"))
         Assert.True(FuncUtiles.JulioCesarValido("JU,OR"))
         Assert.False(FuncUtiles.JulioCesarValido("JU,O,R"))
         Assert.False(FuncUtiles.JulioCesarValido("JX"))

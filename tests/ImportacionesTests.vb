@@ -65,19 +65,14 @@ Public Class ImportacionesTests
     End Sub
 
     <Fact>
-    Public Sub ExcelPorOleDbNoHayControladorAqui()
-        Using paquete As New OfficeOpenXml.ExcelPackage(New FileInfo(Ruta("precios.xlsx")))
-            paquete.Workbook.Worksheets.Add("Hoja1").Cells(1, 1).Value = "Codigo"
-            paquete.Save()
-        End Using
-        Vistos.Clear()
-        Dim ds As DataSet = New DataSet, archivo = Ruta("precios")
+    Public Sub ExcelPorOleDbCanceladoNoDevuelveNada()
+        Dim ds As DataSet = New DataSet, archivo = "precios"
         EnPantalla(Sub()
-                       Responder(Elegir(Ruta("precios.xlsx")), Pulsar("OK"))
+                       Responder(Pulsar("Cancel"))
                        ds = FuncUtiles.Imports4Excel(archivo)
                    End Sub)
         Assert.Null(ds)
-        Assert.Equal(2, Vistos.Count)
+        Assert.Equal("precios.xls", archivo)
     End Sub
 
     <Fact>
