@@ -81,7 +81,7 @@ Public Class ComboBoxFinder
         InitializeComponent()
     End Sub
     Private Sub ComboBoxFinder_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Enter
-        txt.Select()
+        If ActiveControl IsNot txt Then txt.Select()
     End Sub
 
     Private Sub txt_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txt.KeyDown

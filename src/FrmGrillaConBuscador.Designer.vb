@@ -160,6 +160,7 @@ Partial Class FrmGrillaConBuscador
         Me.ClientSize = New System.Drawing.Size(541, 426)
         Me.Controls.Add(Me.spcPrincipal)
         Me.Controls.Add(Me.GridFinder1)
+        Me.KeyPreview = True
         Me.Margin = New System.Windows.Forms.Padding(2)
         Me.Name = "FrmGrillaConBuscador"
         Me.Text = "Buscador"

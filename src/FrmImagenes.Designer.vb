@@ -179,6 +179,7 @@ Partial Class FrmImagenes
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
         Me.MaximizeBox = False
         Me.MinimizeBox = False
+        Me.KeyPreview = True
         Me.Name = "FrmImagenes"
         Me.Padding = New System.Windows.Forms.Padding(9)
         Me.ShowInTaskbar = False

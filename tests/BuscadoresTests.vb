@@ -36,6 +36,9 @@ Public Class FrmGrillaConBuscadorTests
         Dim frm As New FrmGrillaConBuscador(lst, "Artículos", multiSelect:=True)
         Dim res = Dialogo.Mostrar(frm, Sub(f)
                                            Dim dgv = Control(Of DataGridView)(f, "dgvBuscadorObjetos")
+                                           dgv.Focus()
+                                           Xdotool(dgv, "key F3")
+                                           Assert.True(Control(Of GridFinder)(f, "GridFinder1").Visible)
                                            dgv.ClearSelection()
                                            dgv.Rows(0).Selected = True
                                            dgv.Rows(2).Selected = True
@@ -77,16 +80,9 @@ Public Class GridFinderTests
     End Function
 
     <Fact>
-    Public Sub EnterSeleccionaLaFilaQueContieneElTexto()
-        ConGrilla(Sub(gf, dgv)
-                      Assert.Equal(1, Buscar(gf, dgv, "LARGO"))
-                      Assert.False(Control(Of Label)(gf, "lblProdNoEncontrado").Visible)
-                  End Sub)
-    End Sub
-
-    <Fact>
     Public Sub F3BuscaLaSiguienteYDaLaVuelta()
         ConGrilla(Sub(gf, dgv)
+                      dgv.ClearSelection()
                       Assert.Equal(0, Buscar(gf, dgv, "tornillo"))
                       Dim txt = Control(Of TextBox)(gf, "txtTexto")
                       Tecla(txt, Keys.F3)

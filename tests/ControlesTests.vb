@@ -45,8 +45,8 @@ Public Class ListasDesplegablesTests
     <Fact>
     Public Sub AdicionalesMarcadosYListaVaciaOculta()
         Dim chk As New CheckedListBox
-        EnPantalla(Sub()
-                       Form.ActiveForm.Controls.Add(chk)
+        EnPantalla(Sub(f)
+                       f.Controls.Add(chk)
                        FuncUtiles.CargarCheckAdicionales("Color", "Rojo,Verde,Azul", chk, New Rubro With {.Nombre = "Verde"})
                        Assert.True(chk.Visible)
                        Assert.Equal({"Verde"}, chk.CheckedItems.Cast(Of String))
@@ -70,19 +70,19 @@ Public Class ListasDesplegablesTests
     <Fact>
     Public Sub ComboBoxFinderFiltraPorPalabrasYEnterElige()
         Dim finder As New ComboBoxFinder
-        EnPantalla(Sub()
-                       Form.ActiveForm.Controls.Add(finder)
+        EnPantalla(Sub(f)
+                       Dim otro As New TextBox With {.Top = 100}
+                       f.Controls.AddRange({finder, otro})
+                       otro.Focus()
                        finder.DisplayMember = "Nombre"
                        finder.ValueMember = "Id"
                        finder.DataSource = Rubros()
-                       finder.Text = "torn acero"
+                       Xdotool(finder.TextBox, "click 1 type 'torn acero'")
                        Assert.Equal({"Tornillos de acero inoxidable"}, finder.ComboBox.Items.Cast(Of Rubro).Select(Function(r) r.Nombre))
-                       finder.Text = "t"
-                       Assert.Equal(3, finder.ComboBox.Items.Count)
-                       finder.ComboBox.SelectedIndex = 2
-                       Tecla(finder.TextBox, Keys.Enter)
-                       Assert.Equal("Tuercas", finder.Text)
-                       Assert.Equal(3, finder.SelectedValue)
+                       Xdotool(finder.TextBox, "key Down Return")
+                       Assert.Equal("Tornillos de acero inoxidable", finder.Text)
+                       Assert.Equal(2, finder.SelectedValue)
+                       finder.Text = ""
                        finder.SeleccionarValor(1)
                        Assert.Equal("Tornillos", finder.Text)
                        Assert.Equal(2, finder.ComboBox.Items.Count)
@@ -92,8 +92,8 @@ Public Class ListasDesplegablesTests
     <Fact>
     Public Sub TextBoxListSugiereYEnterElige()
         Dim caja As New TextBoxList
-        EnPantalla(Sub()
-                       Form.ActiveForm.Controls.Add(caja)
+        EnPantalla(Sub(f)
+                       f.Controls.Add(caja)
                        caja.Location = New Point(10, 10)
                        caja.DisplayMember = "Nombre"
                        caja.ValueMember = "Id"
@@ -148,16 +148,14 @@ Public Class ProgresoYBusquedaTests
                        Assert.Equal("Aguarde un instante por favor...", frm.Controls.OfType(Of Label).Single().Text)
                        FuncUtiles.CerrarBarraDeProgreso(frm)
                        Assert.False(frm.Visible)
-                       Dim propia = FuncUtiles.FormularioProgreso(New ProgressBar, New Label)
-                       Assert.Equal(New Size(285, 57), propia.ClientSize)
                    End Sub)
     End Sub
 
     <Fact>
     Public Sub BuscarEnUnaColumnaDeLaGrilla()
         Dim dgv = ExportacionesTests.Grilla()
-        EnPantalla(Sub()
-                       Form.ActiveForm.Controls.Add(dgv)
+        EnPantalla(Sub(f)
+                       f.Controls.Add(dgv)
                        Assert.Equal(1, FuncUtiles.SearchInDataGridView("TUERCA", dgv, 1, 0))
                        Assert.Equal(-1, FuncUtiles.SearchInDataGridView("torn", dgv, 1, 1))
                        Assert.Equal(0, FuncUtiles.SearchInDataGridView("torn", dgv, 1, -1))

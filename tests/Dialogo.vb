@@ -10,12 +10,22 @@ Public Module Dialogo
         AddHandler form.Shown, Sub() form.BeginInvoke(Sub()
                                                            Try
                                                                pasos(form)
+                                                           Catch ex As Exception
+                                                               If fallo Is Nothing Then fallo = ex
                                                            Finally
                                                                If form.Visible Then form.Close()
                                                            End Try
                                                        End Sub)
-        Return form.ShowDialog()
+        Dim res = form.ShowDialog()
+        ' A step that failed inside the form's message loop fails the test once the form is closed.
+        Dim primero = fallo
+        fallo = Nothing
+        If primero IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(primero).Throw()
+        Return res
     End Function
+
+    ''' <summary>The first failure of a step run inside a form's message loop.</summary>
+    Private fallo As Exception
 
     Public Function Control(Of T As Control)(contenedor As Control, nombre As String) As T
         Return CType(contenedor.Controls.Find(nombre, True).Single(), T)
@@ -25,6 +35,25 @@ Public Module Dialogo
     Public Sub Tecla(destino As Control, tecla As Keys)
         Evento(destino, "OnKeyDown", New KeyEventArgs(tecla))
         Evento(destino, "OnKeyUp", New KeyEventArgs(tecla))
+    End Sub
+
+    ''' <summary>
+    ''' Moves the pointer over the control (or over the zone of it given), then works the keyboard and
+    ''' mouse with xdotool, as the user does; the control's form handles what that sends.
+    ''' </summary>
+    Public Sub Xdotool(sobre As Control, acciones As String, Optional zona As Rectangle = Nothing)
+        If zona.IsEmpty Then zona = sobre.ClientRectangle
+        Dim centro = sobre.PointToScreen(New Point(zona.X + zona.Width \ 2, zona.Y + zona.Height \ 2))
+        Using p = Process.Start(New ProcessStartInfo("xdotool", "mousemove " & centro.X & " " & centro.Y & " " & acciones) With {.UseShellExecute = False})
+            While Not p.HasExited
+                Application.DoEvents()
+                Threading.Thread.Sleep(10)
+            End While
+        End Using
+        For i = 1 To 20
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Next
     End Sub
 
     ''' <summary>Raises the control's protected On... method, as the user's action on it would.</summary>
@@ -49,7 +78,12 @@ Public Module Dialogo
                                    reloj.Dispose()
                                    Vistos.Add(nuevo.Text)
                                    Responder(pasos.Skip(1).ToArray())
-                                   pasos(0)(nuevo)
+                                   Try
+                                       pasos(0)(nuevo)
+                                   Catch ex As Exception
+                                       If fallo Is Nothing Then fallo = ex
+                                       nuevo.Close()
+                                   End Try
                                End Sub
         reloj.Start()
     End Sub
@@ -80,10 +114,10 @@ Public Module Dialogo
     End Function
 
     ''' <summary>Runs the steps while a plain form is on screen, as a caller's window would be.</summary>
-    Public Sub EnPantalla(pasos As Action)
+    Public Sub EnPantalla(pasos As Action(Of Form))
         ' The export dialogs open on the desktop folder, which a user session has.
         IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Desktop))
-        Mostrar(New Form, Sub() pasos())
+        Mostrar(New Form, pasos)
     End Sub
 End Module
 

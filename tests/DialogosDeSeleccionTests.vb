@@ -62,7 +62,7 @@ Public Class FrmIngresarDobleTests
         Dim res = Dialogo.Mostrar(frm, Sub(f)
                                            Assert.False(Control(Of TextBox)(f, "txt").Visible)
                                            Assert.Equal("Eva", Control(Of ComboBox)(f, "cbx2").Text)
-                                           Control(Of Button)(f, "btnAceptar").PerformClick()
+                                           Xdotool(f, "key Return")
                                        End Sub)
         Assert.Equal(DialogResult.OK, res)
         Assert.Equal("1", frm.SelectedValue)

@@ -59,9 +59,9 @@ Public Class FrmImagenesTests
                                            Control(Of Button)(f, "btnRight").PerformClick()
                                            Assert.Same(lst(1).Imagen, Control(Of PictureBox)(f, "pbxImagen").Image)
                                            Assert.Equal("Dorso", Control(Of Label)(f, "lblResaltar").Text)
-                                           Control(Of Button)(f, "btn1").PerformClick()
+                                           Xdotool(f, "key Escape")
                                        End Sub)
-        Assert.Equal(DialogResult.Yes, res)
+        Assert.Equal(DialogResult.No, res)
     End Sub
 
     <Fact>

@@ -63,19 +63,20 @@ Public Class FrmEditarTextoHtmlTests
         Dim frm As New FrmEditarTextoHtml("Detalle")
         Dialogo.Mostrar(frm, Sub(f)
                                  Dim menu As ContextMenuStrip = Editor(f).RichTextBoxElement.ContextMenu
-                                 menu.Show(Editor(f), New Point(5, 5))
+                                 Xdotool(Editor(f), "click 3")
+                                 Assert.True(menu.Visible)
                                  Dim opcion = menu.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "Insertar Tabla")
-                                 menu.Close()
                                  Responder(Sub(pregunta)
                                                Control(Of NumericUpDown)(pregunta, "nudFilas").Value = 3
-                                               Control(Of NumericUpDown)(pregunta, "nudColumnas").Value = 4
+                                               Control(Of NumericUpDown)(pregunta, "nudColumnas").Value = 2
                                                Control(Of Button)(pregunta, "btnAceptar").PerformClick()
                                            End Sub)
-                                 opcion.PerformClick()
+                                 Xdotool(menu, "click 1", opcion.Bounds)
                                  Control(Of Button)(f, "btnAceptar").PerformClick()
                              End Sub)
         Dim tabla = Text.RegularExpressions.Regex.Match(frm.strTextoHtml, "<table>.*</table>").Value
         Assert.Equal(3, Text.RegularExpressions.Regex.Matches(tabla, "<tr>").Count)
-        Assert.Equal(12, Text.RegularExpressions.Regex.Matches(tabla, "<td>").Count)
+        Assert.Equal(6, Text.RegularExpressions.Regex.Matches(tabla, "<td>").Count)
+        Assert.Equal({"Detalle", vbTab, vbTab, vbTab}, frm.strTextoPlano.Split({Environment.NewLine}, StringSplitOptions.None))
     End Sub
 End Class

@@ -46,6 +46,8 @@ Namespace WinControls.UI
         Public Sub New()
             RichTextBoxElement = New RadRichTextEditorElement(Me)
             texto.ContextMenuStrip = RichTextBoxElement.ContextMenu
+            ' Mono's TextBox has a menu of its own, which would be shown instead.
+            texto.ContextMenu = Nothing
             Controls.Add(texto)
         End Sub
 
