@@ -65,6 +65,8 @@ Public Class ClsCheckBoxGrid
         If (e.RowIndex >= 0 AndAlso e.ColumnIndex = 0) Then 'set the state of the header checkbox by the state of the rows
             Dim headerIsChecked As Boolean = True
             For Each row As DataGridViewRow In Me.grid.Rows
+                ' The new-entry row holds no data and is never ticked, so it is left out.
+                If row.IsNewRow Then Continue For
                 ' EditedFormattedValue is read because the clicked cell's Value does not yet hold
                 ' its new state when CellContentClick fires.
                 If Not Convert.ToBoolean(row.Cells(Me.nombreColumna).EditedFormattedValue) Then

@@ -192,7 +192,8 @@ Public Class ClsDiffObject
             ' against the titles, so every name must exist and keep the same order as the titles.
             If ObjetoComparar.GetType.GetProperty(prop) IsNot Nothing Then
                 ' The value is converted to String as it is added, because the list holds strings.
-                lstLog.Add(ObjetoComparar.GetType.GetProperty(prop).GetValue(ObjetoComparar, Nothing))
+                ' Nothing becomes "", so it is shown as blank.
+                lstLog.Add(ObjetoComparar.GetType.GetProperty(prop).GetValue(ObjetoComparar, Nothing) & "")
             End If
         Next
 
@@ -234,8 +235,9 @@ Public Class ClsDiffObject
         For Each prop As String In lstPropiedades
             ' Previous values are read from ObjetoOriginal with the same names. Both lists must
             ' line up index by index with the titles.
+            ' A previous value of Nothing is kept as "".
             If ObjetoOriginal.GetType.GetProperty(prop) IsNot Nothing Then
-                lstLogModificacion.Add(ObjetoOriginal.GetType.GetProperty(prop).GetValue(ObjetoOriginal, Nothing))
+                lstLogModificacion.Add(ObjetoOriginal.GetType.GetProperty(prop).GetValue(ObjetoOriginal, Nothing) & "")
             End If
         Next
 

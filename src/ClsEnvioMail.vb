@@ -278,13 +278,13 @@ Public Class ClsEnvioMail
 
     Public Sub New(ByVal mailOrigen As String, ByVal usuario As String, ByVal password As String, ByVal servidorSMTP As String, ByVal puerto As Integer, ByVal nombreDesde As String, isEnabledSsl As Boolean)
         ' Throws before building anything when a required sender field is empty or the port is 0.
-        ' Sign-in uses mailOrigen together with password.
+        ' Sign-in uses usuario together with password.
         If String.IsNullOrEmpty(password) OrElse String.IsNullOrEmpty(puerto) OrElse puerto = 0 OrElse String.IsNullOrEmpty(usuario) OrElse String.IsNullOrEmpty(nombreDesde) OrElse String.IsNullOrEmpty(servidorSMTP) Then
             Throw New Exception("Los datos del remitente no estan completos, verifique y vuelta a intentarlo")
         Else
             cliente = New SmtpClient(servidorSMTP, puerto)
             With cliente
-                .Credentials = New System.Net.NetworkCredential(mailOrigen, password)
+                .Credentials = New System.Net.NetworkCredential(usuario, password)
                 .EnableSsl = isEnabledSsl
             End With
             mail = New MailMessage
@@ -336,7 +336,7 @@ Public Class ClsEnvioMail
             .[To].Add(Destinatario)
             .Bcc.Clear()
             If bccDestinatario.Length > 0 Then
-                Dim addresses As String() = bccDestinatario.Split(";"c)
+                Dim addresses As String() = bccDestinatario.Split({";"c}, StringSplitOptions.RemoveEmptyEntries)
                 For Each address As String In addresses
                     .Bcc.Add(address)
                 Next
@@ -368,10 +368,13 @@ Public Class ClsEnvioMail
             success = False
             Return False
         Finally
-            ' Runs after both success and failure. The attachment list is dropped and To is
-            ' cleared, so the next send starts without them. Subject and Body stay on the shared
-            ' MailMessage; Bcc is set anew by each send.
+            ' Runs after both success and failure. The attachments are disposed, which releases
+            ' their streams, the list is dropped and To is cleared, so the next send starts without
+            ' them. Subject and Body stay on the shared MailMessage; Bcc is set anew by each send.
             Adjuntos = Nothing
+            For Each adjunto In mail.Attachments
+                adjunto.Dispose()
+            Next
             mail.Attachments.Clear()
             mail.To.Clear()
         End Try

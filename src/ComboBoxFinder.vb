@@ -118,6 +118,7 @@ Public Class ComboBoxFinder
             ' Down on the last item wraps to the first.
             If (cbx.SelectedIndex = cbx.Items.Count - 1) Then
                 cbx.SelectedIndex = 0
+                e.Handled = True
             End If
         Else
             txt_KeyDown(txt, e)

@@ -33,7 +33,8 @@ Public Class DlgArbol
         Me.chkInactivos.Visible = Not String.IsNullOrWhiteSpace(nombrePropBaja)
         Me.defInactivos = checkearInactivos
         ' Without tipoObj, the element type comes from the first item, and an empty list keeps
-        ' Object. With tipoObj, tipoLista is taken from tipoLst only.
+        ' Object. With tipoObj, tipoLista is taken from tipoLst when given, and otherwise stays a
+        ' List(Of Object).
         If tipoObj Is Nothing Then
             If lst IsNot Nothing Then
                 tipoLista = lst.GetType
@@ -43,7 +44,7 @@ Public Class DlgArbol
             End If
         Else
             tipo = tipoObj
-            tipoLista = tipoLst
+            If tipoLst IsNot Nothing Then tipoLista = tipoLst
         End If
 
         ' Setting Nothing makes the getter create a new list of tipoLista. Parents added later go
@@ -205,7 +206,7 @@ Public Class DlgArbol
         ' When no inactive property is given, the box is hidden and forced on so nothing is
         ' filtered out.
         Me.chkInactivos.Checked = Me.defInactivos
-        If Not Me.chkInactivos.Visible Then
+        If String.IsNullOrWhiteSpace(Me.nombrePropBaja) Then
             Me.chkInactivos.Checked = True
         End If
 
@@ -216,8 +217,7 @@ Public Class DlgArbol
     End Sub
 
     Private Sub DibujarArbol()
-        ' CrearNodos(0) clears the tree, so redrawing after toggling inactives drops the checks
-        ' the user made; only the ids in lstSelDef are checked again.
+        ' CrearNodos(0) clears the tree; the ids in lstSelDef are checked again.
         CrearNodos(0)
         Me.trvArbol.ExpandAll()
         Me.trvArbol.SelectedNode = Nothing
@@ -268,7 +268,7 @@ Public Class DlgArbol
         End Try
     End Function
 
-    Private Function GetOrden(ByRef obj As Object) As String
+    Private Function GetOrden(ByRef obj As Object) As Object
         Try
             Return Me.tipo.GetProperty(Me.nombrePropOrden).GetValue(obj, Nothing)
         Catch ex As Exception
@@ -315,7 +315,7 @@ Public Class DlgArbol
 
     Private Sub CrearNodos(ByVal padreId As Integer, Optional ByVal nodoPadre As TreeNode = Nothing)
         If nodoPadre Is Nothing Then Me.trvArbol.Nodes.Clear()
-        ' Sorting is by the text of the order property, so "10" comes before "9". Inactive objects
+        ' Sorting is by the value of the order property, so numbers sort as numbers. Inactive objects
         ' are left out unless chkInactivos is checked, and their descendants go with them because
         ' recursion starts only from drawn nodes.
         For Each obj In Me.lst.Cast(Of Object).OrderBy(Function(o) Me.GetOrden(o)).Where(Function(o) Me.GetPadreId(o) = padreId AndAlso (Me.chkInactivos.Checked OrElse Not Me.GetBaja(o))).Select(Function(o) o).ToList()
@@ -372,8 +372,7 @@ Public Class DlgArbol
     End Function
 
     ''' <summary>
-    ''' Counts top-level nodes and their direct children only. A root with one child and one
-    ''' grandchild gives 2.
+    ''' Counts the nodes at every level. A root with one child and one grandchild gives 3.
     ''' </summary>
     Public Function getTotalObj() As Integer
         Dim int As Integer = 0
@@ -381,8 +380,8 @@ Public Class DlgArbol
         For Each n As TreeNode In nodos
             int += 1
             If n.Nodes.Count > 0 Then
-                For Each ci In n.Nodes
-                    int += 1
+                For Each ci As TreeNode In n.Nodes
+                    int += 1 + ci.GetNodeCount(True)
                 Next
             End If
         Next
@@ -447,6 +446,8 @@ Public Class DlgArbol
     End Sub
 
     Private Sub chkInactivos_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkInactivos.CheckedChanged
+        ' The checks the user made are kept across the redraw.
+        If Me.trvArbol.Nodes.Count > 0 Then Me.lstSelDef = getObjSeleccionados()
         DibujarArbol()
     End Sub
 

@@ -33,10 +33,11 @@ Public Class FrmEditarTextoHtml
         Dim strTextoIniciar As String = ""
         ' HTML wins over plain text when both are given. A whitespace-only value counts as empty,
         ' and if both are empty the editor opens blank.
+        ' Plain text is read as text, so its lines and angle brackets stay as written.
         If Not String.IsNullOrWhiteSpace(strTextoHtml) Then
             strTextoIniciar = strTextoHtml
         ElseIf Not String.IsNullOrWhiteSpace(strTextoPlano) Then
-            strTextoIniciar = strTextoPlano
+            radRichTextEditor.Document = providerPlainText.Import(strTextoPlano)
         End If
         If Not String.IsNullOrWhiteSpace(strTextoIniciar) Then
             Dim providerHtml As New HtmlFormatProvider
@@ -85,13 +86,17 @@ Public Class FrmEditarTextoHtml
         Try
             Dim TextoHtml As String = providerHtml.Export(curDocument)
             Dim TextoPlano As String = providerPlainText.Export(curDocument)
-            ' If the exported plain text is blank, the previous strTextoHtml, strTextoPlano and
-            ' Tag are kept, yet the dialog still closes with OK.
+            ' If the exported plain text is blank, strTextoHtml, strTextoPlano and Tag come back
+            ' empty, so the caller can clear the text.
             If Not String.IsNullOrWhiteSpace(TextoPlano) Then
                 Me.strTextoHtml = TextoHtml
                 Me.strTextoPlano = TextoPlano
                 ' Tag carries the same HTML for callers that read it instead of the field.
                 Me.Tag = Me.strTextoHtml
+            Else
+                Me.strTextoHtml = ""
+                Me.strTextoPlano = ""
+                Me.Tag = ""
             End If
             Me.DialogResult = DialogResult.OK
             Me.Close()

@@ -13,8 +13,7 @@ Imports System.Data.OleDb
 Imports System.Text.RegularExpressions
 ''' <summary>
 ''' Shared helpers for the desktop forms: document and bank number checks, numbers in words,
-''' price codes, images, files and mail. Every member is Shared except MostrarDatExcel and
-''' ReleaseObject.
+''' price codes, images, files and mail. Every member is Shared except MostrarDatExcel.
 ''' </summary>
 Public Class FuncUtiles
     ''' <summary>
@@ -158,10 +157,11 @@ Public Class FuncUtiles
     ''' unidadMedida, which is pixels by default.
     ''' </summary>
     Public Shared Function getAnchoString(ByVal str As String, ByVal fuente As Font, Optional ByVal unidadMedida As GraphicsUnit = GraphicsUnit.Pixel) As Single
-        Dim g As Graphics = Graphics.FromImage(New Bitmap(1, 1))
-        g.PageUnit = unidadMedida
+        Using bmp As New Bitmap(1, 1), g As Graphics = Graphics.FromImage(bmp)
+            g.PageUnit = unidadMedida
 
-        Return g.MeasureString(str, fuente).Width
+            Return g.MeasureString(str, fuente).Width
+        End Using
 
     End Function
 
@@ -1427,13 +1427,12 @@ Public Class FuncUtiles
 
     Public Shared Function ImageFromBase64String(ByVal base64 As String) As System.Drawing.Image
 
-        Using ms As New MemoryStream(Convert.FromBase64String(base64))
-            ' Convert byte[] to Image
-            Dim retImage = System.Drawing.Image.FromStream(ms)
-            ms.Close()
+        ' The stream stays open, because the image reads from it for as long as it is used.
+        Dim ms As New MemoryStream(Convert.FromBase64String(base64))
+        ' Convert byte[] to Image
+        Dim retImage = System.Drawing.Image.FromStream(ms)
 
-            Return retImage
-        End Using
+        Return retImage
 
     End Function
     Public Shared Function BytesFromBase64String(ByVal base64 As String) As Byte()
@@ -1685,7 +1684,8 @@ Public Class FuncUtiles
             MessageBox.Show(ex.Message)
             _retorno = Nothing
         Finally
-            If _tempMS IsNot Nothing Then
+            ' The stream of a decoded image stays open, because the image reads from it.
+            If _tempMS IsNot Nothing AndAlso _retorno Is Nothing Then
                 _tempMS.Close()
             End If
         End Try
@@ -1998,6 +1998,11 @@ Public Class FuncUtiles
                 res = True
             End If
         End Using
+        If Not res Then
+            ' Cancelled: the Excel started above is closed again.
+            excel.Quit()
+            ReleaseObject(excel)
+        End If
         Return res
     End Function
 
@@ -2062,7 +2067,8 @@ Public Class FuncUtiles
 
 
                     Catch ex As Exception
-
+                        ' The cell stays as written so far, and the next one keeps its column.
+                        If cel.Visible Then Y += 1
                     End Try
 
                 Next
@@ -2095,13 +2101,16 @@ Public Class FuncUtiles
 
         formProgreso.Close()
 
-        wBook.SaveAs(nombreArchivo, Microsoft.Office.Interop.Excel.XlFileFormat.xlAddIn)
+        wBook.SaveAs(nombreArchivo, Microsoft.Office.Interop.Excel.XlFileFormat.xlWorkbookNormal)
 
         Dim vUI As New VirtualUI
 
 
         If vUI.Active Then
             vUI.DownloadFile(nombreArchivo)
+            ' The user gets the file, so the hidden Excel is closed.
+            excel.Quit()
+            ReleaseObject(excel)
         Else
             'open the file
             excel.Workbooks.Open(nombreArchivo)
@@ -2299,6 +2308,7 @@ Public Class FuncUtiles
                 sTabla = dtable.Rows(CInt(0))("TABLE_NAME").ToString
             Catch ex As Exception
                 MessageBox.Show(ex.Message)
+                .Close()
                 Return Nothing
             End Try
         End With
@@ -2324,6 +2334,8 @@ Public Class FuncUtiles
         Catch ex As Exception
             MessageBox.Show(ex.Message)
             Return Nothing
+        Finally
+            oledbConn.Close()
         End Try
     End Function
 
@@ -2414,7 +2426,7 @@ Public Class FuncUtiles
     ''' ReleaseComObject returns the remaining count, so the loop repeats until the COM object
     ''' is fully released.
     ''' </summary>
-    Private Sub ReleaseObject(ByVal o As Object)
+    Private Shared Sub ReleaseObject(ByVal o As Object)
         Try
             While (System.Runtime.InteropServices.Marshal.ReleaseComObject(o) > 0)
 
@@ -2647,7 +2659,8 @@ Public Class FuncUtiles
                             Try
                                 ' Leer bytes del campo
                                 Dim valorBytes As Byte() = reader.ReadBytes(campo.Longitud)
-                                Dim valorString As String = System.Text.Encoding.ASCII.GetString(valorBytes)
+                                ' Text is read in the Windows Latin code page, so accents and ñ stay.
+                                Dim valorString As String = System.Text.Encoding.GetEncoding(1252).GetString(valorBytes)
 
                                 ' Asignar valor
                                 row(j) = LimpiarValorSeguro(valorString)
@@ -2881,7 +2894,8 @@ Public Class FuncUtiles
     ''' <summary>
     ''' Dumps the database with mysqldump and zips the dump into the temp folder. For one
     ''' company name only it uploads the zip, then deletes both temp files. Errors are shown,
-    ''' not rethrown.
+    ''' not rethrown. The FTP user and password come from the environment variables
+    ''' BKP_FTP_USUARIO and BKP_FTP_CLAVE.
     ''' </summary>
     Public Shared Sub HacerBkp(ByVal Usuario As String, ByVal Password As String, ByVal Db As String, ByVal RazonSocial As String)
         Try
@@ -2917,7 +2931,7 @@ Public Class FuncUtiles
             My.Computer.FileSystem.DeleteFile(nombreArchivo, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
 
             If RazonSocial.ToUpper = "GARLEDOR" Then
-                My.Computer.Network.UploadFile(My.Computer.FileSystem.SpecialDirectories.Temp & "\" & nombreZip, "ftp://backup.example/" & nombreZip, "usuario_bkp", "<FTP_PASSWORD>", True, 100)
+                My.Computer.Network.UploadFile(My.Computer.FileSystem.SpecialDirectories.Temp & "\" & nombreZip, "ftp://backup.example/" & nombreZip, Environment.GetEnvironmentVariable("BKP_FTP_USUARIO"), Environment.GetEnvironmentVariable("BKP_FTP_CLAVE"), True, 100)
             End If
 
             My.Computer.FileSystem.DeleteFile(My.Computer.FileSystem.SpecialDirectories.Temp & "\" & nombreZip, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)

@@ -171,6 +171,7 @@ Public Class TextBoxList
         If Not Lista.Focused Then
             Lista.Visible = False
         End If
+        MyBase.OnLeave(e)
     End Sub
 
     ''' <summary>
@@ -178,7 +179,8 @@ Public Class TextBoxList
     ''' </summary>
     Protected Overrides Sub OnKeyDown(ByVal e As System.Windows.Forms.KeyEventArgs)
 
-        If e.KeyCode = Keys.Enter And Lista.Items.Count > 0 Then
+        ' Enter takes a suggestion only while the list is shown.
+        If e.KeyCode = Keys.Enter And Lista.Visible And Lista.Items.Count > 0 Then
             SeleccionarElemento()
         ElseIf e.KeyCode = Keys.Down And Lista.Items.Count > 0 Then
             ' Focuses the first suggestion so arrow keys and Enter work in the list.
@@ -186,7 +188,7 @@ Public Class TextBoxList
             Lista.Focus()
             Lista.BringToFront()
         End If
-
+        MyBase.OnKeyDown(e)
     End Sub
 
     Protected Overrides Sub OnLocationChanged(ByVal e As System.EventArgs)
@@ -227,9 +229,10 @@ Public Class TextBoxList
                         ' A 1x1 bitmap gives a Graphics to measure text without a window
                         ' handle; a 170-pixel item gives width 200, possibly narrower than the
                         ' box.
-                        Dim g As Graphics = Graphics.FromImage(New Bitmap(1, 1))
-                        Dim size As SizeF = g.MeasureString(strLarget, Lista.Font)
-                        Lista.Width = CInt(size.Width + 30)
+                        Using bmp As New Bitmap(1, 1), g As Graphics = Graphics.FromImage(bmp)
+                            Dim size As SizeF = g.MeasureString(strLarget, Lista.Font)
+                            Lista.Width = CInt(size.Width + 30)
+                        End Using
                     End If
 
                 End If

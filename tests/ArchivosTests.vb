@@ -82,6 +82,12 @@ Public Class ExportacionesTests
                        FuncUtiles.DataGridView2Excel(Grilla(), "listado", "Lista de precios", "Fin de la lista")
                        Responder(Elegir(Ruta("dos.xls")))
                        FuncUtiles.DataGridView2Excel("Dos grillas", Grilla(), Grilla(), "Pie uno", "Pie dos")
+                       Dim conCasilla = Grilla()
+                       conCasilla.Columns.Insert(0, New DataGridViewCheckBoxColumn With {.HeaderText = "Activo"})
+                       conCasilla.Rows(0).Cells(0).Value = True
+                       conCasilla.Rows(1).Cells(0).Value = DBNull.Value
+                       Responder(Elegir(Ruta("casillas.xls")))
+                       FuncUtiles.DataGridView2Excel(conCasilla, "casillas", "", "")
                    End Sub)
         Dim c = Celdas(Ruta("listado.xls"))
         Assert.Equal("Lista de precios", c(0, 0))
@@ -97,6 +103,8 @@ Public Class ExportacionesTests
         End Using
         Dim d = Celdas(Ruta("dos.xls"))
         Assert.Equal({"Dos grillas", "Código", "001", "002", "Pie uno", Nothing, "Código", "001", "002", "Pie dos"}, Enumerable.Range(0, 10).Select(Function(i) d(i, 0)))
+        Dim e = Celdas(Ruta("casillas.xls"))
+        Assert.Equal({"X", "001", "002"}, {e(1, 0), e(1, 1), e(2, 1)})
     End Sub
 
     <Fact>

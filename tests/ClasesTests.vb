@@ -24,6 +24,9 @@ Public Class ClsDiffObjectTests
         Assert.Equal("Nombre: Ana -> Eva | Domicilio:  -> Mitre 10 | ", New ClsDiffObject(props, titulos, despues, antes).logDetalle)
         Assert.Equal("Nombre: Ana -> Eva | Domicilio:  Mitre 10 | ", New ClsDiffObject(props, titulos, despues, antes, False).logDetalle)
         Assert.Null(New ClsDiffObject(props, titulos, antes, antes).logDetalle)
+        Dim sinDomicilio As New Cliente With {.Nombre = "Ana"}
+        Assert.Equal("Nombre: Ana -> Eva | Domicilio:  -> Mitre 10 | ", New ClsDiffObject(props, titulos, despues, sinDomicilio).logDetalle)
+        Assert.Equal("Nombre: Ana -> Eva | Domicilio:  Mitre 10 | ", New ClsDiffObject(props, titulos, despues, sinDomicilio, False).logDetalle)
     End Sub
 
     <Fact>
@@ -32,6 +35,7 @@ Public Class ClsDiffObjectTests
         Dim nuevo As New Cliente With {.Nombre = "Ana", .Domicilio = " "}
         Assert.Equal("Nombre: Ana | Domicilio: Sin Especificar | ", New ClsDiffObject(props, props, nuevo).logDetalle)
         Assert.Equal("Ana: Ana | ", New ClsDiffObject(New List(Of String) From {"Nombre"}, nuevo, New List(Of String) From {"Nombre"}).logDetalle)
+        Assert.Equal("Nombre: Ana | Domicilio: Sin Especificar | ", New ClsDiffObject(props, props, New Cliente With {.Nombre = "Ana"}).logDetalle)
     End Sub
 End Class
 
@@ -50,7 +54,7 @@ Public Class ClsCheckBoxGridTests
     <Fact>
     Public Sub LaCasillaDelEncabezadoMarcaTodasLasFilasYLasFilasLaActualizan()
         Dim frm As New Form
-        Dim dgv As New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToAddRows = False}
+        Dim dgv As New DataGridView With {.Dock = DockStyle.Fill}
         dgv.Columns.Add("Nombre", "Nombre")
         dgv.Rows.Add("Ana")
         dgv.Rows.Add("Eva")
@@ -64,12 +68,16 @@ Public Class ClsCheckBoxGridTests
                                  Assert.Equal("colChek", dgv.Columns(0).Name)
                                  Evento(chk, "OnClick", EventArgs.Empty)
                                  Assert.True(chk.Checked)
-                                 Assert.True(dgv.Rows.Cast(Of DataGridViewRow).All(Function(r) CBool(r.Cells("colChek").Value)))
-                                 Assert.Equal(2, clicks)
+                                 Assert.True(CBool(dgv.Rows(0).Cells("colChek").Value) AndAlso CBool(dgv.Rows(1).Cells("colChek").Value))
+                                 Assert.Equal(3, clicks)
                                  dgv.Rows(1).Cells(0).Value = False
                                  Evento(dgv, "OnCellContentClick", New DataGridViewCellEventArgs(0, 1))
                                  Assert.False(chk.Checked)
-                                 Assert.Equal(3, clicks)
+                                 Assert.Equal(4, clicks)
+                                 ' The new-entry row at the bottom is not a row to tick.
+                                 dgv.Rows(1).Cells(0).Value = True
+                                 Evento(dgv, "OnCellContentClick", New DataGridViewCellEventArgs(0, 1))
+                                 Assert.True(chk.Checked)
                              End Sub)
     End Sub
 End Class

@@ -16,12 +16,13 @@ Public Class ClsEnvioMailTests
             Dim mje As String = ""
             Dim envio = FuncUtiles.CrearMail("ventas@empresa.test", "ventas", "clave", "127.0.0.1", servidor.Puerto, "Ventas", False, mje)
             FuncUtiles.AgregarAdjuntoAMail(envio, Text.Encoding.UTF8.GetBytes("%PDF"), "factura.pdf", "", "factura")
-            Assert.True(FuncUtiles.EnviarMail(envio, "cliente@destino.test", "Factura 0001", "Adjuntamos su factura.", False, "a@x.test;b@x.test"), envio.msgError)
+            Assert.True(FuncUtiles.EnviarMail(envio, "cliente@destino.test", "Factura 0001", "Adjuntamos su factura.", False, "a@x.test;;b@x.test;"), envio.msgError)
             Assert.Equal("", envio.msgError)
             Assert.True(FuncUtiles.EnviarMail(envio, "otro@destino.test", "Recordatorio", "<b>Vence hoy</b>", True), envio.msgError)
 
             Dim primero = servidor.Mensajes(0), segundo = servidor.Mensajes(1)
             Assert.Equal({"cliente@destino.test", "a@x.test", "b@x.test"}, primero.Destinatarios)
+            Assert.Equal("ventas", primero.Usuario)
             Assert.Equal("Factura 0001", primero.Mensaje.Subject)
             Assert.Equal("Ventas", primero.Mensaje.From.Mailboxes.Single().Name)
             Assert.Contains("Adjuntamos su factura.", primero.Mensaje.TextBody)

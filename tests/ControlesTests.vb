@@ -92,6 +92,9 @@ Public Class ListasDesplegablesTests
     <Fact>
     Public Sub TextBoxListSugiereYEnterElige()
         Dim caja As New TextBoxList
+        Dim teclas = 0, salidas = 0
+        AddHandler caja.KeyDown, Sub() teclas += 1
+        AddHandler caja.Leave, Sub() salidas += 1
         EnPantalla(Sub(f)
                        f.Controls.Add(caja)
                        caja.Location = New Point(10, 10)
@@ -105,6 +108,8 @@ Public Class ListasDesplegablesTests
                        Assert.Equal("Tuercas", caja.Text)
                        Assert.Equal(3, caja.SelectedValue)
                        Assert.Equal("Tuercas", CType(caja.SelectedItem, Rubro).Nombre)
+                       Evento(caja, "OnLeave", EventArgs.Empty)
+                       Assert.Equal({1, 1}, {teclas, salidas})
                        caja.Text = ""
                        Assert.Equal(0, caja.SelectedValue)
                        Assert.Null(caja.SelectedItem)

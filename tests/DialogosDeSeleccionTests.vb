@@ -41,9 +41,9 @@ Public Class FrmIngresarDobleTests
         Assert.Equal(DialogResult.Cancel, res)
         Assert.Equal("", frm.TextoIngresado)
 
-        Dim negativo As New FrmIngresarDoble("Ajuste", "Cliente", "Ajuste", Clientes(), "Id", "Nombre", "D", "1", "50", -100)
+        Dim negativo As New FrmIngresarDoble("Ajuste", "Cliente", "Ajuste", Clientes(), "Id", "Nombre", "D", "1", "12,5", -100)
         Assert.Equal(DialogResult.OK, Dialogo.Mostrar(negativo, Sub(f) Control(Of Button)(f, "btnAceptar").PerformClick()))
-        Assert.Equal("-50", negativo.TextoIngresado)
+        Assert.Equal("-12,5", negativo.TextoIngresado)
 
         Dim optativo As New FrmIngresarDoble("Nota", "Cliente", "Nota", New List(Of String) From {"Ana", "Eva"}, "", "", "V", "Eva", "", obligatorio:=False)
         Dim vacio = Dialogo.Mostrar(optativo, Sub(f)
@@ -68,6 +68,14 @@ Public Class FrmIngresarDobleTests
         Assert.Equal("1", frm.SelectedValue)
         Assert.Equal("2", frm.SelectedValueLista2)
         Assert.Equal("2", frm.Tag)
+
+        ' With an empty second list the dialog asks for a typed value instead.
+        Dim sinSegunda As New FrmIngresarDoble("Traslado", "Desde", "Motivo", Clientes(), "Id", "Nombre", New List(Of Rubro), "Id", "Nombre", "1", "")
+        Assert.Equal(DialogResult.OK, Dialogo.Mostrar(sinSegunda, Sub(f)
+                                                                      Control(Of TextBox)(f, "txt").Text = "Mudanza"
+                                                                      Control(Of Button)(f, "btnAceptar").PerformClick()
+                                                                  End Sub))
+        Assert.Equal("Mudanza", sinSegunda.Tag)
     End Sub
 End Class
 
@@ -98,6 +106,9 @@ Public Class DlgArbolTests
                                        End Sub)
         Assert.Equal(DialogResult.OK, res)
         Assert.Equal({"Tornillos"}, CType(dlg.Tag, List(Of Rubro)).Select(Function(r) r.Nombre))
+
+        Dim tipado As New DlgArbol("Rubros", Hojas(), "Id", "Nombre", "PadreId", "Padre", "Orden", "Baja", tipoObj:=GetType(Rubro))
+        Dialogo.Mostrar(tipado, Sub() Assert.Equal({"Ferretería", "Tornillos"}, Textos(tipado.TreeViewArbol.Nodes)))
     End Sub
 
     <Fact>

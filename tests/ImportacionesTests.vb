@@ -43,7 +43,7 @@ Public Class ImportacionesTests
         Next
         w.Write(CByte(&HD))
         For Each registro In registros
-            w.Write(Text.Encoding.ASCII.GetBytes(registro))
+            w.Write(Text.Encoding.GetEncoding(1252).GetBytes(registro))
         Next
         w.Write(CByte(&H1A))
         Return ms.ToArray()
@@ -51,7 +51,7 @@ Public Class ImportacionesTests
 
     <Fact>
     Public Sub UnDbfSinControladorSeLeeSaltandoLosBorrados()
-        File.WriteAllBytes(Ruta("articulos.dbf"), Dbf(" 001 Tornillo  ", "*002 Borrado   ", " 003 Tuerca    "))
+        File.WriteAllBytes(Ruta("articulos.dbf"), Dbf(" 001 Tornillo  ", "*002 Borrado   ", " 003 Tuerca Ñ  "))
         File.WriteAllBytes(Ruta("articulos.cdx"), {0})
         Dim ds As DataSet = Nothing
         EnPantalla(Sub()
@@ -60,7 +60,7 @@ Public Class ImportacionesTests
                    End Sub)
         Dim tabla = ds.Tables("DBF_Table")
         Assert.Equal({"CODIGO", "NOMBRE"}, tabla.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName))
-        Assert.Equal({"001", "Tornillo", "003", "Tuerca"}, tabla.Rows.Cast(Of DataRow).SelectMany(Function(r) r.ItemArray.Cast(Of String)))
+        Assert.Equal({"001", "Tornillo", "003", "Tuerca Ñ"}, tabla.Rows.Cast(Of DataRow).SelectMany(Function(r) r.ItemArray.Cast(Of String)))
         Assert.False(File.Exists(Ruta("articulos.cdx")))
     End Sub
 

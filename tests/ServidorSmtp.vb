@@ -4,13 +4,14 @@ Imports System.Net.Sockets
 
 ''' <summary>
 ''' A small SMTP server on 127.0.0.1 for the mail tests: it keeps each message it accepts with its
-''' envelope, or refuses every message when asked to.
+''' envelope and the user it signed in as, or refuses every message when asked to.
 ''' </summary>
 Public Class ServidorSmtp
     Implements IDisposable
 
     Public Class Recibido
         Public Property Destinatarios As New List(Of String)
+        Public Property Usuario As String
         Public Property Mensaje As MimeKit.MimeMessage
     End Class
 
@@ -44,6 +45,17 @@ Public Class ServidorSmtp
                         If linea Is Nothing OrElse linea.ToUpper() = "QUIT" Then
                             escritor.WriteLine("221 Adios")
                             Exit Do
+                        ElseIf linea.ToUpper().StartsWith("EHLO") Then
+                            escritor.WriteLine("250-localhost")
+                            escritor.WriteLine("250 AUTH LOGIN")
+                            Continue Do
+                        ElseIf linea.ToUpper() = "AUTH LOGIN" Then
+                            escritor.WriteLine("334 VXNlcm5hbWU6")
+                            actual.Usuario = Text.Encoding.UTF8.GetString(Convert.FromBase64String(lector.ReadLine()))
+                            escritor.WriteLine("334 UGFzc3dvcmQ6")
+                            lector.ReadLine()
+                            escritor.WriteLine("235 OK")
+                            Continue Do
                         ElseIf linea.ToUpper().StartsWith("RCPT TO:") Then
                             actual.Destinatarios.Add(linea.Substring(8).Trim(" "c, "<"c, ">"c))
                         ElseIf linea.ToUpper() = "DATA" AndAlso rechazar Then

@@ -27,21 +27,21 @@ Public Class FrmEditarTextoHtmlTests
 
     <Fact>
     Public Sub MuestraElTextoYAceptarLoDevuelveEnHtmlYPlano()
-        Dim frm As New FrmEditarTextoHtml("Entregar en el depósito")
+        Dim frm As New FrmEditarTextoHtml("Entregar en el depósito <urgente>")
         Dim res = Dialogo.Mostrar(frm, Sub(f)
                                            Dim caja = Buscar(Of TextBox)(Editor(f))
-                                           Assert.Equal("Entregar en el depósito", caja.Text)
+                                           Assert.Equal("Entregar en el depósito <urgente>", caja.Text)
                                            caja.AppendText(" de Rosario")
                                            Control(Of Button)(f, "btnAceptar").PerformClick()
                                        End Sub)
         Assert.Equal(DialogResult.OK, res)
-        Assert.Equal("Entregar en el depósito de Rosario", frm.strTextoPlano)
-        Assert.Contains("<p>Entregar en el dep", frm.strTextoHtml)
+        Assert.Equal("Entregar en el depósito <urgente> de Rosario", frm.strTextoPlano)
+        Assert.Contains("&lt;urgente&gt; de Rosario</p>", frm.strTextoHtml)
         Assert.Equal(frm.strTextoHtml, frm.Tag)
     End Sub
 
     <Fact>
-    Public Sub ConHtmlMuestraSuTextoYVacioConservaLoRecibidoPeroDaOk()
+    Public Sub ConHtmlMuestraSuTextoYVaciarloDevuelveTextosVacios()
         Dim frm As New FrmEditarTextoHtml("plano", "<p>Primera l&iacute;nea</p><p>Segunda</p>")
         Dim res = Dialogo.Mostrar(frm, Sub(f)
                                            Dim caja = Buscar(Of TextBox)(Editor(f))
@@ -50,9 +50,9 @@ Public Class FrmEditarTextoHtmlTests
                                            Control(Of Button)(f, "btnAceptar").PerformClick()
                                        End Sub)
         Assert.Equal(DialogResult.OK, res)
-        Assert.Equal("plano", frm.strTextoPlano)
-        Assert.Equal("<p>Primera l&iacute;nea</p><p>Segunda</p>", frm.strTextoHtml)
-        Assert.Null(frm.Tag)
+        Assert.Equal("", frm.strTextoPlano)
+        Assert.Equal("", frm.strTextoHtml)
+        Assert.Equal("", frm.Tag)
 
         Dim cancelado As New FrmEditarTextoHtml("texto")
         Assert.Equal(DialogResult.Cancel, Dialogo.Mostrar(cancelado, Sub(f) Control(Of Button)(f, "btnCancelar").PerformClick()))

@@ -6,12 +6,16 @@ Imports System.IO
 Imports OfficeOpenXml
 
 Public Enum XlFileFormat
-    xlAddIn = 18
+    xlWorkbookNormal = -4143
 End Enum
 
 Public Class ApplicationClass
     Public ReadOnly Property Workbooks As New Workbooks
     Public Property Visible As Boolean
+
+    ''' <summary>No Excel process is started here, so there is nothing to close.</summary>
+    Public Sub Quit()
+    End Sub
 
     Private ReadOnly Property HojaActiva As Worksheet
         Get

@@ -1,7 +1,7 @@
 ' Stand-in for Telerik UI for WinForms (the rich-text editor, its menus, documents and format
 ' providers). The editor is an editable text control whose Document follows what is typed, one
 ' paragraph a line; the HTML provider reads HTML (or plain text) into paragraphs and tables and
-' writes them back as HTML, the text provider writes the plain text; the right-click menu raises
+' writes them back as HTML, the text provider reads and writes plain text; the right-click menu raises
 ' Showing and shows the groups added; ShowInsertTableDialog asks for rows and columns and puts a
 ' table of that size into the document. A rich-text renderer is not rebuilt beyond that.
 Imports System.ComponentModel
@@ -170,11 +170,8 @@ Namespace WinForms.Documents.FormatProviders.Html
 
         ''' <summary>Reads HTML into paragraphs and tables; text without tags is read one paragraph a line.</summary>
         Public Function Import(input As String) As RadDocument
+            If Not ReEtiqueta.IsMatch(input) Then Return New Txt.TxtFormatProvider().Import(input)
             Dim documento As New RadDocument
-            If Not ReEtiqueta.IsMatch(input) Then
-                documento.Paragraphs.AddRange(input.Replace(vbCrLf, vbLf).Split(ChrW(10)))
-                Return documento
-            End If
             For Each tabla As Match In ReTabla.Matches(input)
                 Dim filas = ReFila.Matches(tabla.Value).Cast(Of Match).Select(Function(f) ReCelda.Matches(f.Value).Cast(Of Match).Select(Function(c) SoloTexto(c.Groups(1).Value).Trim()).ToList()).ToList()
                 Dim celdas(Math.Max(filas.Count, 1) - 1, Math.Max(filas.Select(Function(f) f.Count).DefaultIfEmpty(1).Max(), 1) - 1) As String
@@ -215,6 +212,13 @@ End Namespace
 Namespace WinForms.Documents.FormatProviders.Txt
 
     Public Class TxtFormatProvider
+        ''' <summary>Reads the text one paragraph a line, as written.</summary>
+        Public Function Import(input As String) As RadDocument
+            Dim documento As New RadDocument
+            documento.Paragraphs.AddRange(input.Replace(vbCrLf, vbLf).Split(ChrW(10)))
+            Return documento
+        End Function
+
         Public Function Export(document As RadDocument) As String
             Dim lineas As New List(Of String)(document.Paragraphs)
             For Each tabla In document.Tables

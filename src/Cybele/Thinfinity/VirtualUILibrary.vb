@@ -108,14 +108,16 @@ Namespace Cybele.Thinfinity
             End If
 
             If keyBaseDir IsNot Nothing Then
-                ' An IntPtr size of 8 means a 64-bit process, so the DLL of matching bitness is
-                ' chosen. A missing value returns Nothing, and a non-string value makes DirectCast
-                ' throw.
-                If IntPtr.Size = 8 Then
-                    Return DirectCast(keyBaseDir.GetValue("TargetDir_x64", Nothing), String)
-                Else
-                    Return DirectCast(keyBaseDir.GetValue("TargetDir_x86", Nothing), String)
-                End If
+                Using keyBaseDir
+                    ' An IntPtr size of 8 means a 64-bit process, so the DLL of matching bitness is
+                    ' chosen. A missing value returns Nothing, and a non-string value makes DirectCast
+                    ' throw.
+                    If IntPtr.Size = 8 Then
+                        Return DirectCast(keyBaseDir.GetValue("TargetDir_x64", Nothing), String)
+                    Else
+                        Return DirectCast(keyBaseDir.GetValue("TargetDir_x86", Nothing), String)
+                    End If
+                End Using
             End If
 
             Return Nothing
