@@ -80,7 +80,7 @@ Public Class FrmGrillaConBuscador
         End If
     End Sub
 
-    Private Sub DgvEquipo_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles dgvBuscadorObjetos.KeyPress
+    Private Sub DgvBuscadorObjetos_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles dgvBuscadorObjetos.KeyPress
         If e.KeyChar = Chr(Windows.Forms.Keys.Enter) And Me.Modal Then
             DgvBuscadorObjetos_CellDoubleClick(Nothing, Nothing)
         End If

@@ -23,7 +23,7 @@ Public NotInheritable Class FrmImagenes
         locationDef = location
         lblTitulo.Text = titulo
     End Sub
-    Private Sub FrmAdvertencia_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub FrmImagenes_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         AdecuarControles()
         ImagenSeleccionada = 0
     End Sub
@@ -128,7 +128,7 @@ Public NotInheritable Class FrmImagenes
         DialogResult = CType(sender, Button).DialogResult
         Close()
     End Sub
-    Private Sub Advertencia_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub FrmImagenes_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         Select Case e.KeyCode
             Case Keys.Enter
                 ' Enter always answers with btn1, whatever botonDefecto says.

@@ -1971,25 +1971,25 @@ Public Class FuncUtiles
                 wSheet = wBook.ActiveSheet
 
 
-                Dim ProgressBar As New Form
+                Dim formProgreso As New Form
                 p = New ProgressBar
                 l = New Label
 
-                ProgressBar.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-                ProgressBar.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-                ProgressBar.ClientSize = New System.Drawing.Size(285, 57)
-                ProgressBar.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
-                ProgressBar.ControlBox = False
-                ProgressBar.StartPosition = FormStartPosition.CenterScreen
+                formProgreso.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+                formProgreso.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+                formProgreso.ClientSize = New System.Drawing.Size(285, 57)
+                formProgreso.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
+                formProgreso.ControlBox = False
+                formProgreso.StartPosition = FormStartPosition.CenterScreen
 
                 p.Location = New System.Drawing.Point(12, 12)
                 p.Size = New System.Drawing.Size(261, 23)
                 l.Location = New System.Drawing.Point(30, 42)
                 l.Size = New System.Drawing.Size(0, 13)
                 l.AutoSize = True
-                ProgressBar.Controls.Add(p)
-                ProgressBar.Controls.Add(l)
-                ProgressBar.Show()
+                formProgreso.Controls.Add(p)
+                formProgreso.Controls.Add(l)
+                formProgreso.Show()
 
                 p.Minimum = 0
                 p.Value = 0
