@@ -65,7 +65,6 @@ Public Class ClsLayout
         ' starts at 0.
         If FrmPB Is Nothing OrElse Not FrmPB.Visible Then
             'definiciones
-            FrmPB = New System.Windows.Forms.Form
             Pro = New System.Windows.Forms.ProgressBar
             lbl = New System.Windows.Forms.Label
 

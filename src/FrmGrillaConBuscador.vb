@@ -64,7 +64,7 @@ Public Class FrmGrillaConBuscador
             Else
                 ' Each bound item must expose an Objeto member, resolved at run time. Tag gets
                 ' that value, not the row item.
-                Me.Tag = CType(dgvBuscadorObjetos.CurrentRow.DataBoundItem, Object).Objeto
+                Me.Tag = dgvBuscadorObjetos.CurrentRow.DataBoundItem.Objeto
                 DialogResult = Windows.Forms.DialogResult.OK
                 Me.Close()
             End If

@@ -683,8 +683,7 @@ Public Class FuncUtiles
     ''' "12,34" gives True, "12,3" gives False.
     ''' </summary>
     Private Shared Function ControlarCantDecimales(ByVal strNumero As String, ByVal cantdec As Integer) As Boolean
-        Dim NumeroR(2) As String
-        NumeroR = strNumero.Split(DecSep)
+        Dim NumeroR As String() = strNumero.Split(DecSep)
         Try
             If NumeroR(1).Length >= cantdec Then
                 Return True
@@ -736,7 +735,7 @@ Public Class FuncUtiles
         A = Valor - Entero
 
         For i As Short = 1 To CShort(A.Length)
-            If CChar(A.Chars(i - 1)) = DecSep Then
+            If A.Chars(i - 1) = DecSep Then
                 '"hay separador de comas"
                 A = A.Substring(i)
                 If A.Length > 2 Then
@@ -1326,7 +1325,7 @@ Public Class FuncUtiles
     ''' </summary>
     Public Shared Function JulioCesarValido(ByVal jc As String) As Boolean
         Dim contComas As Integer = 0
-        For Each c As Char In CStr(jc.ToLower)
+        For Each c As Char In jc.ToLower
             If c = "," Or c = "." Then
                 c = ","
                 contComas += 1
@@ -1770,10 +1769,9 @@ Public Class FuncUtiles
                 tamBmp.Height = img.Height
             End If
 
-            Dim elem As New Bitmap(img.Width, img.Height)
-            ' elem becomes the caller's image itself, so the next line changes the resolution
+            ' elem is the caller's image itself, so the next line changes the resolution
             ' of the input images.
-            elem = img
+            Dim elem As Bitmap = img
             ' DrawImage given only a position scales by resolution. All images and the result
             ' therefore share the first image's DPI, so each is drawn at its pixel size.
             elem.SetResolution(lstImagenes.First.HorizontalResolution, lstImagenes.First.VerticalResolution)
@@ -1903,8 +1901,7 @@ Public Class FuncUtiles
                 Dim strFilePath As String = sfdFile.FileName
 
                 Try
-                    Dim dtableAux As New DataTable
-                    dtableAux = Dtable.Copy
+                    Dim dtableAux As DataTable = Dtable.Copy
                     dtableAux.PrimaryKey = Nothing
                     dtableAux.Constraints.Clear()
 
